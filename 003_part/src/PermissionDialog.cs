@@ -40,18 +40,18 @@ public sealed partial class PermissionDialog : System.Windows.Forms.Form
 	/// <remarks></remarks>
 	private void PermissionDialog_Load(object sender, EventArgs e)
 	{
-		// The Tags and the characters tested in f_value_check must pair up: the box given 400 is
-		// the one set from 'r' at position 0, and so on. Each digit of the sum stays within 0–7,
+		// The Tags and the characters tested in f_value_check must pair up: the 読取 box (R) gets
+		// 400 and is set from 'r' at position 0, and so on. Each digit of the sum stays within 0–7,
 		// e.g. 400+200+40+4 = 644.
-		chkUsrX.Tag = 400;
+		chkUsrR.Tag = 400;
 		chkUsrW.Tag = 200;
-		chkUsrR.Tag = 100;
-		chkGrpX.Tag = 40;
+		chkUsrX.Tag = 100;
+		chkGrpR.Tag = 40;
 		chkGrpW.Tag = 20;
-		chkGrpR.Tag = 10;
-		chkAllX.Tag = 4;
+		chkGrpX.Tag = 10;
+		chkAllR.Tag = 4;
 		chkAllW.Tag = 2;
-		chkAllR.Tag = 1;
+		chkAllX.Tag = 1;
 		f_value_check();
 	}
 
@@ -142,9 +142,9 @@ public sealed partial class PermissionDialog : System.Windows.Forms.Form
 		} else {
 			// strChmod must be empty or at least nine characters long, or Substring throws.
 			if (strChmod.Substring(0, 1) == "r") {
-				this.chkUsrX.Checked = true;
+				this.chkUsrR.Checked = true;
 			} else {
-				this.chkUsrX.Checked = false;
+				this.chkUsrR.Checked = false;
 			}
 			if (strChmod.Substring(1, 1) == "w") {
 				this.chkUsrW.Checked = true;
@@ -152,14 +152,14 @@ public sealed partial class PermissionDialog : System.Windows.Forms.Form
 				this.chkUsrW.Checked = false;
 			}
 			if (strChmod.Substring(2, 1) == "x") {
-				this.chkUsrR.Checked = true;
+				this.chkUsrX.Checked = true;
 			} else {
-				this.chkUsrR.Checked = false;
+				this.chkUsrX.Checked = false;
 			}
 			if (strChmod.Substring(3, 1) == "r") {
-				this.chkGrpX.Checked = true;
+				this.chkGrpR.Checked = true;
 			} else {
-				this.chkGrpX.Checked = false;
+				this.chkGrpR.Checked = false;
 			}
 			if (strChmod.Substring(4, 1) == "w") {
 				this.chkGrpW.Checked = true;
@@ -167,14 +167,14 @@ public sealed partial class PermissionDialog : System.Windows.Forms.Form
 				this.chkGrpW.Checked = false;
 			}
 			if (strChmod.Substring(5, 1) == "x") {
-				this.chkGrpR.Checked = true;
+				this.chkGrpX.Checked = true;
 			} else {
-				this.chkGrpR.Checked = false;
+				this.chkGrpX.Checked = false;
 			}
 			if (strChmod.Substring(6, 1) == "r") {
-				this.chkAllX.Checked = true;
+				this.chkAllR.Checked = true;
 			} else {
-				this.chkAllX.Checked = false;
+				this.chkAllR.Checked = false;
 			}
 			if (strChmod.Substring(7, 1) == "w") {
 				this.chkAllW.Checked = true;
@@ -182,9 +182,9 @@ public sealed partial class PermissionDialog : System.Windows.Forms.Form
 				this.chkAllW.Checked = false;
 			}
 			if (strChmod.Substring(8, 1) == "x") {
-				this.chkAllR.Checked = true;
+				this.chkAllX.Checked = true;
 			} else {
-				this.chkAllR.Checked = false;
+				this.chkAllX.Checked = false;
 			}
 		}
 		m_flag = false;
