@@ -1257,7 +1257,7 @@ Public NotInheritable Class FtpClient
                             Dim anIndex As Integer = anCount - 1
                             ' The first character is the entry type, so only the rest is passed on
                             ' as permissions.
-                            Dim anPermissions As New UnixPermissions(anFields(0).Substring(1))
+                            Dim anPermissions As New PermissionParser(anFields(0).Substring(1))
                             anItems(anIndex) = New RemoteItem()
                             anItems(anIndex).IsDirectory = True
                             anItems(anIndex).Name = anName
@@ -1268,15 +1268,15 @@ Public NotInheritable Class FtpClient
                             End Try
                             anItems(anIndex).Extension = String.Empty
                             anItems(anIndex).Modified = ParseUnixDate(anFields(5), anFields(6), anFields(7))
-                            anItems(anIndex).SymbolicPermissions = anPermissions.ToSymbolic()
-                            anItems(anIndex).OctalPermissions = anPermissions.ToOctal()
+                            anItems(anIndex).SymbolicPermissions = anPermissions.GetTextForm()
+                            anItems(anIndex).OctalPermissions = anPermissions.GetNumericForm()
                             anItems(anIndex).Owner = anFields(2)
                         End If
                     End If
                     If aIncludeFiles AndAlso anFields(0).ToLower().StartsWith(ResourceStrings.GetString(-428423845)) Then
                         anCount += 1
                         Dim anIndex As Integer = anCount - 1
-                        Dim anPermissions As New UnixPermissions(anFields(0).Substring(1))
+                        Dim anPermissions As New PermissionParser(anFields(0).Substring(1))
                         anItems(anIndex) = New RemoteItem()
                         anItems(anIndex).IsDirectory = False
                         anItems(anIndex).Name = anName
@@ -1286,8 +1286,8 @@ Public NotInheritable Class FtpClient
                         End Try
                         anItems(anIndex).Extension = Path.GetExtension(anName).TrimStart("."c)
                         anItems(anIndex).Modified = ParseUnixDate(anFields(5), anFields(6), anFields(7))
-                        anItems(anIndex).SymbolicPermissions = anPermissions.ToSymbolic()
-                        anItems(anIndex).OctalPermissions = anPermissions.ToOctal()
+                        anItems(anIndex).SymbolicPermissions = anPermissions.GetTextForm()
+                        anItems(anIndex).OctalPermissions = anPermissions.GetNumericForm()
                         anItems(anIndex).Owner = anFields(2)
                     End If
                 End If
