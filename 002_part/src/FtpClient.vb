@@ -803,7 +803,7 @@ Public NotInheritable Class FtpClient
             Dim cursorstate As Cursor = Cursor.Current
             Application.DoEvents()
             Cursor.Current = cursorstate
-            blnResponse = CMD_DeleteFile(DirName & StringResources.aaf(322692668) & itm.Name)
+            blnResponse = CMD_DeleteFile(DirName & StringResources.aaf(322692668) & itm.FileName)
             If Not blnResponse Then blnReturn = False
         Next itm
 
@@ -812,7 +812,7 @@ Public NotInheritable Class FtpClient
             Dim cursorstate As Cursor = Cursor.Current
             Application.DoEvents()
             Cursor.Current = cursorstate
-            blnResponse = CMD_DeleteDirectory(DirName & StringResources.aaf(322692668) & itm.Name)
+            blnResponse = CMD_DeleteDirectory(DirName & StringResources.aaf(322692668) & itm.FileName)
             If Not blnResponse Then blnReturn = False
         Next itm
 
@@ -1146,17 +1146,17 @@ Public NotInheritable Class FtpClient
             Application.DoEvents()
             Cursor.Current = cursorstate
             If Me.StopTransfer Then Return TransferOutcome.Aborted
-            strFilePath = remoteDirName & StringResources.aaf(322692668) & it.Name
-            strDisplayDirName = localDirName & StringResources.aaf(322692775) & it.Name
+            strFilePath = remoteDirName & StringResources.aaf(322692668) & it.FileName
+            strDisplayDirName = localDirName & StringResources.aaf(322692775) & it.FileName
             If Not IsInsideFolder(localDirName, strDisplayDirName) Then
                 Response = TransferOutcome.Failed
                 actNum += 1
-                currentNumOfBytes += it.Size
+                currentNumOfBytes += it.FileLength
                 Continue For
             End If
             Try
                 Using strmData As New FileStream(strDisplayDirName, FileMode.Create, FileAccess.Write)
-                    fi = Me.CMD_Download(strmData, displayFolderName, strFilePath, strDisplayDirName, it.Name, actNum, numOfItems, it.Size, numOfBytes, currentNumOfBytes, transferMode, sizeDateTime)
+                    fi = Me.CMD_Download(strmData, displayFolderName, strFilePath, strDisplayDirName, it.FileName, actNum, numOfItems, it.FileLength, numOfBytes, currentNumOfBytes, transferMode, sizeDateTime)
                     strmData.Close()
                 End Using
             Catch
@@ -1165,7 +1165,7 @@ Public NotInheritable Class FtpClient
             If fi = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
             If fi = TransferOutcome.Failed Then Response = TransferOutcome.Failed
             actNum += 1
-            currentNumOfBytes += it.Size
+            currentNumOfBytes += it.FileLength
         Next it
 
         If includingSubDirectories Then
@@ -1175,8 +1175,8 @@ Public NotInheritable Class FtpClient
                 Application.DoEvents()
                 Cursor.Current = cursorstate
                 If Me.StopTransfer Then Return TransferOutcome.Aborted
-                Dim fldPath As String = remoteDirName & StringResources.aaf(322692668) & it.Name
-                Dim fldDisplayPath As String = localDirName & StringResources.aaf(322692775) & it.Name
+                Dim fldPath As String = remoteDirName & StringResources.aaf(322692668) & it.FileName
+                Dim fldDisplayPath As String = localDirName & StringResources.aaf(322692775) & it.FileName
                 If Not IsInsideFolder(localDirName, fldDisplayPath) Then
                     Response = TransferOutcome.Failed
                     Continue For
@@ -1198,17 +1198,17 @@ Public NotInheritable Class FtpClient
         itms = Me.CMD_ItemExists(dir, True, False, False, True)
         If itms.Length = 1 Then
             If numeric Then
-                strData = itms(0).NumericPermissions
+                strData = itms(0).PermissionNumber
             Else
-                strData = itms(0).TextPermissions
+                strData = itms(0).Permission
             End If
         Else
             For Each it As FileEntry In itms
-                If it.Name = StringResources.aaf(322692257) Then
+                If it.FileName = StringResources.aaf(322692257) Then
                     If numeric Then
-                        strData = it.NumericPermissions
+                        strData = it.PermissionNumber
                     Else
-                        strData = it.TextPermissions
+                        strData = it.Permission
                     End If
                     Exit For
                 End If
@@ -1306,15 +1306,15 @@ Public NotInheritable Class FtpClient
                             itms(i - 1) = New FileEntry()
                             With itms(i - 1)
                                 .IsDirectory = True
-                                .Name = strItmName
+                                .FileName = strItmName
                                 Try
-                                    .Size = Integer.Parse(stcList(4))
+                                    .FileLength = Integer.Parse(stcList(4))
                                 Catch
                                 End Try
-                                .Extension = String.Empty
-                                .Modified = Me.refDate(stcList(5), stcList(6), stcList(7))
-                                .NumericPermissions = perm.GetNumericForm()
-                                .TextPermissions = perm.GetTextForm()
+                                .FileExtension = String.Empty
+                                .FileDateTime = Me.refDate(stcList(5), stcList(6), stcList(7))
+                                .PermissionNumber = perm.GetNumericForm()
+                                .Permission = perm.GetTextForm()
                                 .Owner = stcList(2)
                             End With
                         End If
@@ -1325,15 +1325,15 @@ Public NotInheritable Class FtpClient
                         itms(i - 1) = New FileEntry()
                         With itms(i - 1)
                             .IsDirectory = False
-                            .Name = strItmName
+                            .FileName = strItmName
                             Try
-                                .Size = Integer.Parse(stcList(4))
+                                .FileLength = Integer.Parse(stcList(4))
                             Catch
                             End Try
-                            .Extension = Path.GetExtension(strItmName).TrimStart("."c)
-                            .Modified = Me.refDate(stcList(5), stcList(6), stcList(7))
-                            .NumericPermissions = perm.GetNumericForm()
-                            .TextPermissions = perm.GetTextForm()
+                            .FileExtension = Path.GetExtension(strItmName).TrimStart("."c)
+                            .FileDateTime = Me.refDate(stcList(5), stcList(6), stcList(7))
+                            .PermissionNumber = perm.GetNumericForm()
+                            .Permission = perm.GetTextForm()
                             .Owner = stcList(2)
                         End With
                     End If
@@ -1354,12 +1354,12 @@ Public NotInheritable Class FtpClient
                         itms(i - 1) = New FileEntry()
                         With itms(i - 1)
                             .IsDirectory = True
-                            .Name = strItmName
-                            .Size = 0
-                            .Extension = String.Empty
-                            .Modified = Me.GetWinDate(stcList(0) & StringResources.aaf(322693014) & stcList(1))
-                            .NumericPermissions = String.Empty
-                            .TextPermissions = String.Empty
+                            .FileName = strItmName
+                            .FileLength = 0
+                            .FileExtension = String.Empty
+                            .FileDateTime = Me.GetWinDate(stcList(0) & StringResources.aaf(322693014) & stcList(1))
+                            .PermissionNumber = String.Empty
+                            .Permission = String.Empty
                             .Owner = String.Empty
                         End With
                     End If
@@ -1369,15 +1369,15 @@ Public NotInheritable Class FtpClient
                     itms(i - 1) = New FileEntry()
                     With itms(i - 1)
                         .IsDirectory = False
-                        .Name = strItmName
+                        .FileName = strItmName
                         Try
-                            .Size = Integer.Parse(stcList(2))
+                            .FileLength = Integer.Parse(stcList(2))
                         Catch
                         End Try
-                        .Extension = Path.GetExtension(strItmName).TrimStart("."c)
-                        .Modified = Me.GetWinDate(stcList(0) & StringResources.aaf(322693014) & stcList(1))
-                        .NumericPermissions = String.Empty
-                        .TextPermissions = String.Empty
+                        .FileExtension = Path.GetExtension(strItmName).TrimStart("."c)
+                        .FileDateTime = Me.GetWinDate(stcList(0) & StringResources.aaf(322693014) & stcList(1))
+                        .PermissionNumber = String.Empty
+                        .Permission = String.Empty
                         .Owner = String.Empty
                     End With
                 End If
@@ -1410,9 +1410,9 @@ Public NotInheritable Class FtpClient
             End If
             If Not itm.IsDirectory Then
                 itmF.FileCount += 1
-                itmF.TotalBytes += itm.Size
+                itmF.TotalBytes += itm.FileLength
             ElseIf IncludingSubFolders Then
-                itmFSub = CMD_Folder_Status(itmFolder & StringResources.aaf(322692668) & itm.Name, True)
+                itmFSub = CMD_Folder_Status(itmFolder & StringResources.aaf(322692668) & itm.FileName, True)
                 itmF.FileCount += itmFSub.FileCount
                 itmF.TotalBytes += itmFSub.TotalBytes
             End If
@@ -1430,7 +1430,7 @@ Public NotInheritable Class FtpClient
         End If
 
         For Each itm As FileEntry In itms
-            If itm.Name = StringResources.aaf(322692257) Then
+            If itm.FileName = StringResources.aaf(322692257) Then
                 If itm.IsDirectory Then Return PathKind.Directory
                 Return PathKind.File
             End If

@@ -7,7 +7,7 @@ Public NotInheritable Class HostCopyDialog
 
         ' Both boxes list hosts in the order of Hosts, so a box's SelectedIndex is also that
         ' host's index in Hosts. With no hosts the loop never runs and nothing is selected.
-        For Each item As SoltaVia.AppHostSettings In SettingsHolder.Current.Hosts
+        For Each item As DsaFtp.AppHostSettings In SettingsHolder.Current.Hosts
             Me.comboIPAddress1.Items.Add(item.HostName)
             Me.comboIPAddress2.Items.Add(item.HostName)
 

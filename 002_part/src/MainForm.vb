@@ -13,7 +13,8 @@ Public NotInheritable Class MainForm
     Private sessionHostIndex As Integer
     Private dummyFileDirectorPath As String = Application.StartupPath & "\DummyFiles\"
     Private ftpCom As FtpClient = New FtpClient
-    Private connectHandler As CredentialStore = New CredentialStore
+    Private connectHandler As RasDialer = New RasDialer
+    Friend Const PasswordKey As String = "DsaFtpPw"
     Private currentDirL As String = String.Empty
     Private currentDirH As String = String.Empty
     Private isTransfering As Boolean
@@ -165,7 +166,7 @@ Public NotInheritable Class MainForm
             SettingsHolder.Current.Common.PermissionFormat = AwPermissionFormat.Text
         End If
         SettingsHolder.Current.Common.TransferMode = CType(Me.toolStripComboTransferMode.SelectedIndex, AwTransferMode)
-        SettingsHolder.XmlStore.WriteSetting(SettingsHolder.Current)
+        SettingsHolder.XmlStore.Save(SettingsHolder.Current)
 
         '-- Save window state.
         Dim di As String()
@@ -301,7 +302,7 @@ Public NotInheritable Class MainForm
 
         ftpCom.SetHost(SettingsHolder.Current.Hosts(Me.sessionHostIndex).Host)
         ftpCom.SetUserName(SettingsHolder.Current.Hosts(Me.sessionHostIndex).User)
-        ftpCom.SetPassword(DesCipher.DecryptString(SettingsHolder.Current.Hosts(Me.sessionHostIndex).EncryptedPassword, "<ENCRYPTION_KEY>", Encoding.Default))
+        ftpCom.SetPassword(DesCipher.DecryptString(SettingsHolder.Current.Hosts(Me.sessionHostIndex).EncryptedPassword, PasswordKey, Encoding.Default))
         ftpCom.SetPort(SettingsHolder.Current.Hosts(Me.sessionHostIndex).PortNumber)
         ftpCom.SetConnectMode(SettingsHolder.Current.Hosts(Me.sessionHostIndex).ConnectMode)
         ftpCom.SetAsciiExtensions(SettingsHolder.Current.Hosts(Me.sessionHostIndex).AsciiExtensions)
@@ -454,7 +455,7 @@ Public NotInheritable Class MainForm
                 If Me.IsInsideFolder(dummyFileDirectorPath, localFilePath) Then
                     rnt = ftpCom.DownloadFile(remoteFilePath, localFilePath, tm, True)
                 Else
-                    rnt = TransferOutcome.Failure
+                    rnt = TransferOutcome.Failed
                 End If
                 Me.isTransfering = False
 
@@ -470,10 +471,10 @@ Public NotInheritable Class MainForm
                         Catch
                         End Try
 
-                    Case TransferOutcome.Failure
+                    Case TransferOutcome.Failed
                         Me.textLog.AppendText("転送エラーが発生しました。" & vbCrLf)
 
-                    Case TransferOutcome.Suspended
+                    Case TransferOutcome.Aborted
                         Me.textLog.AppendText("転送は中止されました。" & vbCrLf)
                 End Select
 
@@ -570,21 +571,21 @@ Public NotInheritable Class MainForm
 
             If lvit.IsDirectory Then
                 Dim rnt As TransferOutcome = ftpCom.UploadDirectory(localFilePath, remoteFilePath, tm, True, True)
-                If rnt = TransferOutcome.Suspended Then
-                    errRnt = TransferOutcome.Suspended
+                If rnt = TransferOutcome.Aborted Then
+                    errRnt = TransferOutcome.Aborted
                     Exit For
                 End If
-                If rnt = TransferOutcome.Failure Then
-                    errRnt = TransferOutcome.Failure
+                If rnt = TransferOutcome.Failed Then
+                    errRnt = TransferOutcome.Failed
                 End If
             Else
                 Dim rnt As TransferOutcome = ftpCom.UploadFile(localFilePath, remoteFilePath, tm, True)
-                If rnt = TransferOutcome.Suspended Then
-                    errRnt = TransferOutcome.Suspended
+                If rnt = TransferOutcome.Aborted Then
+                    errRnt = TransferOutcome.Aborted
                     Exit For
                 End If
-                If rnt = TransferOutcome.Failure Then
-                    errRnt = TransferOutcome.Failure
+                If rnt = TransferOutcome.Failed Then
+                    errRnt = TransferOutcome.Failed
                 End If
             End If
 
@@ -602,9 +603,9 @@ Public NotInheritable Class MainForm
         Me.ChangeFormState(True, False)
         Me.ConfirmLastLineExistence()
 
-        If errRnt = TransferOutcome.Failure Then
+        If errRnt = TransferOutcome.Failed Then
             Me.textLog.AppendText("転送エラーが発生しました。" & vbCrLf)
-        ElseIf errRnt = TransferOutcome.Suspended Then
+        ElseIf errRnt = TransferOutcome.Aborted Then
             Me.textLog.AppendText("転送は中止されました。" & vbCrLf)
         End If
 
@@ -656,7 +657,7 @@ Public NotInheritable Class MainForm
             End If
 
             If Not Me.IsInsideFolder(Me.currentDirL, localFilePath) Then
-                errRnt = TransferOutcome.Failure
+                errRnt = TransferOutcome.Failed
                 Continue For
             End If
 
@@ -665,21 +666,21 @@ Public NotInheritable Class MainForm
 
             If lvit.IsDirectory Then
                 Dim rnt As TransferOutcome = ftpCom.DownloadDirectory(remoteFilePath, localFilePath, tm, True, True)
-                If rnt = TransferOutcome.Suspended Then
-                    errRnt = TransferOutcome.Suspended
+                If rnt = TransferOutcome.Aborted Then
+                    errRnt = TransferOutcome.Aborted
                     Exit For
                 End If
-                If rnt = TransferOutcome.Failure Then
-                    errRnt = TransferOutcome.Failure
+                If rnt = TransferOutcome.Failed Then
+                    errRnt = TransferOutcome.Failed
                 End If
             Else
                 Dim rnt As TransferOutcome = ftpCom.DownloadFile(remoteFilePath, localFilePath, tm, True)
-                If rnt = TransferOutcome.Suspended Then
-                    errRnt = TransferOutcome.Suspended
+                If rnt = TransferOutcome.Aborted Then
+                    errRnt = TransferOutcome.Aborted
                     Exit For
                 End If
-                If rnt = TransferOutcome.Failure Then
-                    errRnt = TransferOutcome.Failure
+                If rnt = TransferOutcome.Failed Then
+                    errRnt = TransferOutcome.Failed
                 End If
             End If
 
@@ -697,9 +698,9 @@ Public NotInheritable Class MainForm
         Me.ChangeFormState(True, False)
         Me.ConfirmLastLineExistence()
 
-        If errRnt = TransferOutcome.Failure Then
+        If errRnt = TransferOutcome.Failed Then
             Me.textLog.AppendText("転送エラーが発生しました。" & vbCrLf)
-        ElseIf errRnt = TransferOutcome.Suspended Then
+        ElseIf errRnt = TransferOutcome.Aborted Then
             Me.textLog.AppendText("転送は中止されました。" & vbCrLf)
         End If
 
@@ -761,7 +762,7 @@ Public NotInheritable Class MainForm
 
         ElseIf Me.listViewH.Focused AndAlso ftpCom.GetIsConnected() AndAlso fr.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-            If ftpCom.GetItemType(fr.GetFolderName()) = PathKind.None Then
+            If ftpCom.GetItemType(fr.GetFolderName()) = PathKind.NotExisting Then
 
                 Me.Cursor = Cursors.WaitCursor
                 Dim rnt As Boolean = ftpCom.CreateDirectory(fr.GetFolderName())
@@ -824,7 +825,7 @@ Public NotInheritable Class MainForm
 
         ElseIf Me.listViewH.Focused AndAlso ftpCom.GetIsConnected() AndAlso fr.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-            If ftpCom.GetItemType(fr.GetFolderName()) = PathKind.None Then
+            If ftpCom.GetItemType(fr.GetFolderName()) = PathKind.NotExisting Then
                 Me.Cursor = Cursors.WaitCursor
                 Dim uid As Guid = System.Guid.NewGuid()
                 Dim rnt As TransferOutcome
@@ -837,7 +838,7 @@ Public NotInheritable Class MainForm
                 Me.ListRemoteFolder()
                 Me.SetButtonState()
                 Me.ConfirmLastLineExistence()
-                If rnt = TransferOutcome.Failure Then
+                If rnt = TransferOutcome.Failed Then
                     Me.textLog.AppendText("転送エラーが発生しました。" & vbCrLf)
                 End If
                 Me.Cursor = Cursors.Default
@@ -1003,7 +1004,7 @@ Public NotInheritable Class MainForm
 
                     Me.Cursor = Cursors.WaitCursor
 
-                    If ftpCom.GetItemType(fr.GetFolderName()) = PathKind.None Then
+                    If ftpCom.GetItemType(fr.GetFolderName()) = PathKind.NotExisting Then
                         rnt = ftpCom.RenameFile(lvit.FileName, fr.GetFolderName())
                         Me.ListRemoteFolder()
                         Me.SetButtonState()
@@ -1095,9 +1096,9 @@ Public NotInheritable Class MainForm
                 Dim lvit As FileEntry = CType(selectedItem.Tag, FileEntry)
                 If lvit.IsDirectory Then
                     Dim di As New DirectoryInfo(Me.currentDirL & "\" & lvit.FileName)
-                    Dim stats As DirectoryStats = DirectoryScanner.Scan(di, True)
-                    fileCount = fileCount + stats.FileCount
-                    totalBytes = totalBytes + stats.TotalBytes
+                    Dim stats As DirectoryStats = DirectoryScanner.CountDirectory(di, True)
+                    fileCount = fileCount + stats.FilesNum
+                    totalBytes = totalBytes + stats.TotalFileSize
                 Else
                     fileCount = fileCount + 1
                     totalBytes = totalBytes + lvit.FileLength
@@ -1248,7 +1249,7 @@ Public NotInheritable Class MainForm
             Exit Sub
         End If
 
-        logFilePath = FileDialogs.SaveFile("Log files(*.txt)|*.txt|All files(*.*)|*.*", Me.currentDirL, String.Empty, "txt")
+        logFilePath = FileDialogs.SaveFile(String.Empty, Me.currentDirL, String.Empty, "Log files(*.txt)|*.txt|All files(*.*)|*.*")
         Me.Update()
 
         If logFilePath <> String.Empty Then
@@ -1524,7 +1525,7 @@ Public NotInheritable Class MainForm
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub ftpCom_CommandSent(ByVal sender As Object, ByVal e As LogEventArgs)
-        Me.textLog.AppendText(e.GetMessage())
+        Me.textLog.AppendText(e.Message)
     End Sub
 
     ''' <summary>
@@ -1534,7 +1535,7 @@ Public NotInheritable Class MainForm
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub ftpCom_ResponseReceived(ByVal sender As Object, ByVal e As LogEventArgs)
-        Me.textLog.AppendText(e.GetMessage())
+        Me.textLog.AppendText(e.Message)
     End Sub
 
     ''' <summary>
@@ -1612,7 +1613,7 @@ Public NotInheritable Class MainForm
         hostArray(m - 1) = New DsaFtp.AppHostSettings()
         hostArray(m - 1).HostName = "未設定" + m.ToString()
         SettingsHolder.Current.Hosts = hostArray
-        SettingsHolder.XmlStore.WriteSetting(SettingsHolder.Current)
+        SettingsHolder.XmlStore.Save(SettingsHolder.Current)
 
         '-- Show new host.
         Me.toolStripComboHost.BeginUpdate()
@@ -1659,7 +1660,7 @@ Public NotInheritable Class MainForm
         End If
 
         SettingsHolder.Current.Hosts = hostArray
-        SettingsHolder.XmlStore.WriteSetting(SettingsHolder.Current)
+        SettingsHolder.XmlStore.Save(SettingsHolder.Current)
 
         '-- Show new host.
         Me.toolStripComboHost.BeginUpdate()
@@ -1680,7 +1681,7 @@ Public NotInheritable Class MainForm
 
     Private Sub LoadHostSettings()
 
-        Dim hostSettings As DsaFtp.AppSettings = CType(SettingsHolder.XmlStore.ReadSetting(), DsaFtp.AppSettings)
+        Dim hostSettings As DsaFtp.AppSettings = CType(SettingsHolder.XmlStore.Load(), DsaFtp.AppSettings)
 
         If Not hostSettings Is Nothing AndAlso Not hostSettings.Hosts Is Nothing AndAlso 0 < hostSettings.Hosts.Length Then
             SettingsHolder.Current = hostSettings
@@ -2046,7 +2047,7 @@ Public NotInheritable Class MainForm
 
     Private Function ConnectInit() As Boolean
 
-        If Not connectHandler.IsVpnEstablished() Then
+        If Not connectHandler.GetIsConnected() Then
 
             Dim bRet As Boolean
 
@@ -2056,7 +2057,7 @@ Public NotInheritable Class MainForm
                 Return False
             End If
 
-            bRet = connectHandler.Connect(Me.Handle, SettingsHolder.Current.Hosts(Me.sessionHostIndex).EntryName)
+            bRet = connectHandler.DialInternet(Me.Handle, SettingsHolder.Current.Hosts(Me.sessionHostIndex).EntryName)
             If Not bRet Then
                 Dim Message As String = "接続出来ませんでした。"
                 MessageBox.Show(Message, "Notice", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -2072,7 +2073,7 @@ Public NotInheritable Class MainForm
     Private Function ConnectClose(ByVal isCloseApplication As Boolean) As Boolean
 
         '-- I want to avoid unexpected close.
-        If connectHandler.IsVpnEstablished() Then
+        If connectHandler.GetIsConnected() Then
 
             Dim RetMessage As DialogResult
             Dim Message As String = "プロセスを終了します。よろしくお願いします。"
@@ -2102,7 +2103,7 @@ Public NotInheritable Class MainForm
         Me.ListRemoteFolder()
         Me.SetButtonState()
 
-        If connectHandler.IsVpnEstablished() Then
+        If connectHandler.GetIsConnected() Then
             connectHandler.Disconnect()
         End If
 

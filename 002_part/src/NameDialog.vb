@@ -66,6 +66,14 @@ Public NotInheritable Class NameDialog
 		End Set
   End Property
 
+  Public Function GetFolderName() As String
+    Return Me.InputText
+  End Function
+
+  Public Sub Clear(ByVal name As String)
+    Me.InputText = name
+  End Sub
+
   '入力が空の場合にOKでの終了をブロックする機能
   Private Sub NameDialog_FormClosing(ByVal sender As Object, _
                                      ByVal e As FormClosingEventArgs) _
