@@ -15,7 +15,7 @@ Public NotInheritable Class FolderBrowser
 #Region "   Win32 API"
 
     <DllImport("shell32.dll")> _
-    Private Shared Function SHGetMalloc(ByRef ppMalloc As IShellMalloc) As Integer
+    Private Shared Function SHGetMalloc(<Out()> ByRef ppMalloc As IShellMalloc) As Integer
     End Function
 
     <DllImport("shell32.dll")> _
@@ -272,7 +272,7 @@ Public NotInheritable Class FolderBrowser
         Public ImageIndex As Integer
     End Structure
 
-    <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)> _
+    <ComImport()> <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)> _
     <Guid("00000002-0000-0000-C000-000000000046")> _
     Private Interface IShellMalloc
         <PreserveSig()> _
