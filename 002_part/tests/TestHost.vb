@@ -37,4 +37,37 @@ Public Module TestHost
         Return names.ToArray()
     End Function
 
+    ''' <summary>
+    '''   Runs action; each modal window that it opens is answered in turn by the next of answers, which may fill the
+    '''   window's boxes and returns the button to press. Returns the text that each window showed.
+    ''' </summary>
+    Public Function Answer(ByVal action As Action, ByVal ParamArray answers As Func(Of Form, DialogResult)()) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim seen As New List(Of Form)
+        Dim timer As New Timer()
+        timer.Interval = 50
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.Modal AndAlso f.Visible AndAlso Not seen.Contains(f) AndAlso seen.Count < answers.Length Then
+                                           seen.Add(f)
+                                           Dim field = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                           shown.Add(If(field Is Nothing, f.Text, CStr(field.GetValue(f))))
+                                           f.DialogResult = answers(seen.Count - 1)(f)
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Stop()
+        End Try
+        Return shown
+    End Function
+
+    Public Function Press(ByVal result As DialogResult) As Func(Of Form, DialogResult)
+        Return Function(f As Form) result
+    End Function
+
 End Module
