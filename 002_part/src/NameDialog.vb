@@ -4,7 +4,7 @@ Public NotInheritable Class NameDialog
   Private EmptyFlg As Boolean = False
 
   'コンストラクタ
-  Public Sub New(ByVal ipFormTitle As String, ByVal ipLabelText As String)
+  Public Sub New(ByVal ipLabelText As String, ByVal ipFormTitle As String)
     'この呼び出しはデザイナで必要です。
     InitializeComponent()
 
