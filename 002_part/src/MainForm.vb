@@ -1190,8 +1190,6 @@ Public NotInheritable Class MainForm
         g.PageUnit = GraphicsUnit.Pixel
 
         'SetColumn Autoresize
-        Me.listViewL.BeginUpdate()
-        Me.listViewH.BeginUpdate()
         Dim n As ColumnHeader
         For Each n In Me.listViewL.Columns
             n.Width = -2
@@ -1209,8 +1207,6 @@ Public NotInheritable Class MainForm
                 n.Width = nw
             End If
         Next
-        Me.listViewL.EndUpdate()
-        Me.listViewH.EndUpdate()
 
     End Sub
 
@@ -1298,7 +1294,10 @@ Public NotInheritable Class MainForm
         Dim filePath As String = System.Windows.Forms.Application.StartupPath & "\Readme.html"
 
         If System.IO.File.Exists(filePath) Then
-            System.Diagnostics.Process.Start(filePath)
+            Try
+                System.Diagnostics.Process.Start(filePath)
+            Catch
+            End Try
         Else
             Dim message As String = "Readme.html が見つかりません"
             MessageBox.Show(message, "Notice", MessageBoxButtons.OK, MessageBoxIcon.Information)
