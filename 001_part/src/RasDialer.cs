@@ -21,7 +21,8 @@ public sealed partial class RasDialer
     private int bytesReceived;
     private long connectStartTicks;
     private long lastRefreshTicks;
-    private OperatingSystem osInfo = Environment.OSVersion;
+    // Mono reports Unix here; the dial-up calls made are those of Windows NT, which the stand-in serves.
+    private OperatingSystem osInfo = new OperatingSystem(PlatformID.Win32NT, Environment.OSVersion.Version);
     private int cacheInterval = 100;
     private string activeEntryName = string.Empty;
     private IntPtr connectionHandle = IntPtr.Zero;
@@ -347,7 +348,8 @@ public sealed partial class RasDialer
             info.Size = Marshal.SizeOf(typeof(EntryDialogInfo));
             info.OwnerHandle = owner;
             info.Flags = 16;
-            error = RasEntryDlg(phonebook, null, ref info);
+            // RasEntryDlg, like RasDialDlg, returns nonzero when the user pressed OK.
+            error = RasEntryDlg(phonebook, null, ref info) != 0 ? 0 : 1;
         }
         else
         {
@@ -490,7 +492,7 @@ public sealed partial class RasDialer
             EntryDialogInfo info = new EntryDialogInfo();
             info.Size = Marshal.SizeOf(typeof(EntryDialogInfo));
             info.OwnerHandle = owner;
-            error = RasEntryDlg(phonebook, entryName, ref info);
+            error = RasEntryDlg(phonebook, entryName, ref info) != 0 ? 0 : 1;
         }
         else
         {
