@@ -205,7 +205,7 @@ Public NotInheritable Class PermissionParser
         End If
 
         ' covert to octal number
-        Dim rt As String = total.ToString("0000")
+        Dim rt As String = total.ToString("000")
 
         Return (rt)
     End Function
