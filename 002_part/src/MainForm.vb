@@ -157,6 +157,7 @@ Public NotInheritable Class MainForm
 
         If Not Me.ConnectClose(True) Then
             e.Cancel = True
+            Exit Sub
         End If
 
         '-- Writing general settings.
