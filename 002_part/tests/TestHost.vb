@@ -1,3 +1,6 @@
+' Every test opens the one MainForm on the one Settings.xml and App.ini beside the program, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 '''   Starts the program's main window on settings that a test writes beside the program.
 ''' </summary>
