@@ -1,7 +1,3 @@
-' MainForm asks about a live dial-up line whenever it closes, and the stand-in's line is one for the whole process,
-' so tests that open MainForm must not run side by side.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 '''   Job 11: a host with dial-up set dials its entry before connecting, on the dial-up stand-in's default phonebook
 '''   (APPDATA points it at the test's folder); exit hangs up after its confirmation.
