@@ -12,8 +12,8 @@ Module Program
         Dim client As New FtpClient()
         client.Host = args(0)
         client.Port = Integer.Parse(args(1))
-        AddHandler client.CommandSent, Sub(sender As Object, e As MessageEventArgs) Console.WriteLine("sent:     " & e.Message.TrimEnd())
-        AddHandler client.ResponseReceived, Sub(sender As Object, e As MessageEventArgs) Console.WriteLine("received: " & e.Message.TrimEnd())
+        AddHandler client.CommandSent, Sub(sender As Object, e As LogEventArgs) Console.WriteLine("sent:     " & e.Message.TrimEnd())
+        AddHandler client.ResponseReceived, Sub(sender As Object, e As LogEventArgs) Console.WriteLine("received: " & e.Message.TrimEnd())
         AddHandler client.StateChanged, Sub(sender As Object, e As EventArgs) Console.WriteLine("state:    " & client.State.ToString())
         Console.WriteLine("connecting to " & client.Host & ":" & client.Port & " (timeout " & client.Timeout & " ms)")
         If client.Connect() Then

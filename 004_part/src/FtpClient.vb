@@ -1585,7 +1585,7 @@ Public NotInheritable Class FtpClient
             Else
                 anDisplay = anLine
             End If
-            RaiseEvent CommandSent(Me, New MessageEventArgs(anDisplay))
+            RaiseEvent CommandSent(Me, New LogEventArgs(anDisplay))
         Catch ex As Exception
             ' On a write failure the connection is rebuilt and the command is sent once more with
             ' aRetry False, so each command causes at most one reconnect. The new session starts
@@ -1651,7 +1651,7 @@ Public NotInheritable Class FtpClient
             ' Every caller checks the reply prefix, so an empty reply always counts as failure.
             anResponse = String.Empty
         End Try
-        RaiseEvent ResponseReceived(Me, New MessageEventArgs(anResponse))
+        RaiseEvent ResponseReceived(Me, New LogEventArgs(anResponse))
         ' A preliminary reply means a final reply will still follow on the control connection, so
         ' no command may be sent until that reply is read.
         If anResponse.StartsWith(ResourceStrings.GetString(-428423924)) Then
