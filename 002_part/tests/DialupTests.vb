@@ -4,13 +4,6 @@
 ''' </summary>
 Public Class DialupTests
 
-    Friend Shared Function MenuItem(ByVal form As Form, ByVal name As String) As ToolStripMenuItem
-        For Each top As ToolStripMenuItem In TestHost.Find(Of MenuStrip)(form, "MenuStrip1").Items
-            If top.DropDownItems.ContainsKey(name) Then Return CType(top.DropDownItems(name), ToolStripMenuItem)
-        Next
-        Return Nothing
-    End Function
-
     ''' <summary>Points the stand-in's default phonebook at a new folder, which the next saved host starts in.</summary>
     Friend Shared Sub NewPhonebook()
         Environment.SetEnvironmentVariable("APPDATA", TestHost.MakeFolder("dialup"))
@@ -32,7 +25,7 @@ Public Class DialupTests
         SaveDialupHost(dialer.GetAllEntryNames()(0))
         Dim form As MainForm = TestHost.Open()
         ' The host has no address, so the FTP connection after the dial fails at once.
-        Dim shown As List(Of String) = TestHost.Answer(Sub() MenuItem(form, "menuHostConnect").PerformClick(), TestHost.Press(DialogResult.OK))
+        Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuHostConnect"), TestHost.Press(DialogResult.OK))
         Assert.Equal(New String() {"サーバに接続できませんでした。"}, shown)
         Return form
     End Function
@@ -50,7 +43,7 @@ Public Class DialupTests
                 dialer.RefreshStatus()
                 Assert.True(dialer.GetIsConnected())
 
-                Dim shown As List(Of String) = TestHost.Answer(Sub() MenuItem(form, "menuHostExit").PerformClick(), TestHost.Press(DialogResult.Yes))
+                Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuHostExit"), TestHost.Press(DialogResult.Yes))
                 Assert.Equal(New String() {"プロセスを終了します。よろしくお願いします。"}, shown)
                 dialer.RefreshStatus()
                 Assert.False(dialer.GetIsConnected())
@@ -68,7 +61,7 @@ Public Class DialupTests
         NewPhonebook()
         SaveDialupHost(entryName)
         Using form As MainForm = TestHost.Open()
-            Dim shown As List(Of String) = TestHost.Answer(Sub() MenuItem(form, "menuHostConnect").PerformClick(), TestHost.Press(DialogResult.OK))
+            Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuHostConnect"), TestHost.Press(DialogResult.OK))
             Assert.Equal(New String() {message}, shown)
             Assert.False(New RasDialer().GetIsConnected())
             form.Close()

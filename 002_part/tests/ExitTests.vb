@@ -16,7 +16,7 @@ Public Class ExitTests
         Using form As MainForm = TestHost.Open()
             Dim temp As String = TempFile()
             TestHost.Find(Of SplitContainer)(form, "splitContainerMain").SplitterDistance = 300
-            DialupTests.MenuItem(form, "menuHostExit").PerformClick()
+            TestHost.Click(form, "menuHostExit")
             Assert.True(form.IsDisposed)
             Assert.Equal("300", New IniFile().ReadValue("FormMain", "ListWindow", String.Empty))
             Assert.False(File.Exists(temp))

@@ -9,7 +9,7 @@ Public Class HostsTests
     Public Sub AddAppendsAnUnsetHostAndSelectsIt()
         TestHost.SaveHost(TestHost.MakeFolder("add"))
         Using form As MainForm = TestHost.Open()
-            MenuItem(form, "menuHostAdd").PerformClick()
+            TestHost.Click(form, "menuHostAdd")
             Assert.Equal(New String() {"test", "未設定2"}, HostNames(form))
             Assert.Equal(1, HostCombo(form).SelectedIndex)
             form.Close()
@@ -22,7 +22,7 @@ Public Class HostsTests
         SaveHosts(TestHost.MakeFolder("rm0"), TestHost.MakeFolder("rm1"))
         Using form As MainForm = TestHost.Open()
             HostCombo(form).SelectedIndex = 0
-            Dim remove As Action = Sub() MenuItem(form, "menuHostRemove").PerformClick()
+            Dim remove As Action = Sub() TestHost.Click(form, "menuHostRemove")
             Assert.Equal("h0 を削除してもよろしいですか？", TestHost.Answer(remove, TestHost.Press(DialogResult.No)).Single())
             Assert.Equal(2, Saved().Hosts.Length)
             TestHost.Answer(remove, TestHost.Press(DialogResult.Yes))
@@ -36,7 +36,7 @@ Public Class HostsTests
     Public Sub CopyGivesTheTargetTheSourceSettingsUnderItsOwnName()
         SaveHosts(TestHost.MakeFolder("cp0"), TestHost.MakeFolder("cp1"))
         Using form As MainForm = TestHost.Open()
-            Dim shown = TestHost.Answer(Sub() MenuItem(form, "menuHostCopy").PerformClick(), Function(f) Pick(f, 0, 1), TestHost.Press(DialogResult.Yes))
+            Dim shown = TestHost.Answer(Sub() TestHost.Click(form, "menuHostCopy"), Function(f) Pick(f, 0, 1), TestHost.Press(DialogResult.Yes))
             Assert.Equal("h1に切り換えますか?", shown(1))
             form.Close()
         End Using
@@ -50,7 +50,7 @@ Public Class HostsTests
         Dim before As Byte() = File.ReadAllBytes(SettingsFile)
         Using form As MainForm = TestHost.Open()
             ' the dialog stays open after the refusal; cancel it once the message has closed
-            Dim shown = TestHost.Answer(Sub() MenuItem(form, "menuHostCopy").PerformClick(), Function(f) Pick(f, 1, 1),
+            Dim shown = TestHost.Answer(Sub() TestHost.Click(form, "menuHostCopy"), Function(f) Pick(f, 1, 1),
                                         Function(f) Later(Application.OpenForms.OfType(Of HostCopyDialog)().Single(), DialogResult.Cancel, DialogResult.OK))
             Assert.Equal("同じホストに切り換えることはできません.", shown(1))
             Assert.Equal(before, File.ReadAllBytes(SettingsFile))
@@ -83,11 +83,11 @@ Public Class HostsTests
         File.WriteAllText(Path.Combine(dir, "e.txt"), "e")
         TestHost.SaveHost(TestHost.MakeFolder("edit0"))
         Using form As MainForm = TestHost.Open()
-            TestHost.Answer(Sub() MenuItem(form, "menuHostSetup").PerformClick(), Function(f) Fill(f, dir))
+            TestHost.Answer(Sub() TestHost.Click(form, "menuHostSetup"), Function(f) Fill(f, dir))
             Assert.Equal("srv", HostCombo(form).Text)
             Assert.Equal(New String() {"e.txt"}, TestHost.LocalNames(form))
             ' connecting to a closed port fails, after the password has been decrypted and handed to the client
-            TestHost.Answer(Sub() MenuItem(form, "menuHostConnect").PerformClick(), TestHost.Press(DialogResult.OK))
+            TestHost.Answer(Sub() TestHost.Click(form, "menuHostConnect"), TestHost.Press(DialogResult.OK))
             Dim client As FtpClient = CType(GetType(MainForm).GetField("ftpCom", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), FtpClient)
             Assert.Equal("pa55 word", client.GetPassword())
             form.Close()
@@ -103,7 +103,7 @@ Public Class HostsTests
         TestHost.SaveHost(TestHost.MakeFolder("cancel"))
         Dim before As Byte() = File.ReadAllBytes(SettingsFile)
         Using form As MainForm = TestHost.Open()
-            TestHost.Answer(Sub() MenuItem(form, "menuHostSetup").PerformClick(), Function(f) TypeInto(f, "textHostName", "changed", DialogResult.Cancel))
+            TestHost.Answer(Sub() TestHost.Click(form, "menuHostSetup"), Function(f) TypeInto(f, "textHostName", "changed", DialogResult.Cancel))
             Assert.Equal("test", SettingsHolder.Current.Hosts(0).HostName)
             Assert.Equal(before, File.ReadAllBytes(SettingsFile))
             form.Close()
@@ -121,10 +121,6 @@ Public Class HostsTests
         Return CType(SettingsHolder.XmlStore.Load(), DsaFtp.AppSettings)
     End Function
 
-    Private Shared Function MenuItem(ByVal form As Form, ByVal name As String) As ToolStripItem
-        Return TestHost.Find(Of MenuStrip)(form, "MenuStrip1").Items.Cast(Of ToolStripMenuItem)().SelectMany(Function(m) m.DropDownItems.Cast(Of ToolStripItem)()).First(Function(i) i.Name = name)
-    End Function
-
     Private Shared Function HostCombo(ByVal form As Form) As ToolStripComboBox
         Return CType(TestHost.Find(Of ToolStrip)(form, "toolStrip1").Items("toolStripComboHost"), ToolStripComboBox)
     End Function
@@ -140,17 +136,9 @@ Public Class HostsTests
         Return Later(dialog, DialogResult.OK, DialogResult.None)
     End Function
 
-    ''' <summary>
-    '''   Presses result on dialog a moment after this answer (which returns answer) is done: Mono runs a dialog's closing
-    '''   inside the DialogResult setter, and a message box shown there can be answered only outside TestHost.Answer's tick.
-    ''' </summary>
+    ''' <summary>Presses result on dialog a moment after this answer (which returns answer) is done.</summary>
     Private Shared Function Later(ByVal dialog As Form, ByVal result As DialogResult, ByVal answer As DialogResult) As DialogResult
-        Dim timer As New Timer() With {.Interval = 200}
-        AddHandler timer.Tick, Sub()
-                                   timer.Stop()
-                                   dialog.DialogResult = result
-                               End Sub
-        timer.Start()
+        TestHost.Later(Sub() dialog.DialogResult = result)
         Return answer
     End Function
 

@@ -31,23 +31,9 @@ Public Class LocalFilesTests
         Assert.True(TestHost.Find(Of ListView)(form, "listViewL").Focused)
     End Sub
 
-    Private Sub Click(ByVal form As Form, ByVal name As String)
-        DialupTests.MenuItem(form, name).PerformClick()
-    End Sub
-
     Private Sub PressKey(ByVal form As Form, ByVal key As Keys)
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
             .Invoke(TestHost.Find(Of ListView)(form, "listViewL"), New Object() {New KeyEventArgs(key)})
-    End Sub
-
-    ''' <summary>Runs act once on a timer of its own, so that a window that it opens can be answered meanwhile.</summary>
-    Friend Shared Sub Later(ByVal act As Action)
-        Dim timer As New Timer() With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   timer.Stop()
-                                   act()
-                               End Sub
-        timer.Start()
     End Sub
 
     ''' <summary>Answers a NameDialog with the name typed and OK.</summary>
@@ -63,10 +49,10 @@ Public Class LocalFilesTests
         Dim dir As String = Nothing
         Using form As MainForm = OpenOnFolder(dir)
             SelectOnly(form, "sub")
-            Click(form, "menuCommandOpen")
+            TestHost.Click(form, "menuCommandOpen")
             Assert.Equal(New String() {"deeper", "inner.txt"}, TestHost.LocalNames(form))
             SelectOnly(form, "inner.txt")
-            Click(form, "menuCommandOpen")
+            TestHost.Click(form, "menuCommandOpen")
             Assert.Equal(New String() {"deeper", "inner.txt"}, TestHost.LocalNames(form))
 
             TestHost.Find(Of Button)(form, "buttonBrowseL").PerformClick()
@@ -76,7 +62,7 @@ Public Class LocalFilesTests
             Assert.Equal(New String() {"sub", "a.txt"}, TestHost.LocalNames(form))
 
             File.WriteAllText(Path.Combine(dir, "b.txt"), "")
-            Click(form, "menuToolUpdate")
+            TestHost.Click(form, "menuToolUpdate")
             Assert.Equal(New String() {"sub", "a.txt", "b.txt"}, TestHost.LocalNames(form))
             form.Close()
         End Using
@@ -87,16 +73,16 @@ Public Class LocalFilesTests
         Dim dir As String = Nothing
         Using form As MainForm = OpenOnFolder(dir)
             SelectOnly(form, "a.txt")
-            Dim shown As List(Of String) = TestHost.Answer(Sub() Click(form, "menuCommandDirectoryNew"), Typed("made"))
+            Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuCommandDirectoryNew"), Typed("made"))
             Assert.Equal("フォルダ作成", shown(0))
             SelectOnly(form, "a.txt")
-            TestHost.Answer(Sub() Click(form, "menuCommandFileNew"), Typed("note.txt"))
+            TestHost.Answer(Sub() TestHost.Click(form, "menuCommandFileNew"), Typed("note.txt"))
             Assert.True(Directory.Exists(Path.Combine(dir, "made")))
             Assert.True(File.Exists(Path.Combine(dir, "note.txt")))
             Assert.Equal(New String() {"made", "sub", "a.txt", "note.txt"}, TestHost.LocalNames(form))
 
             SelectOnly(form, "a.txt")
-            shown = TestHost.Answer(Sub() Click(form, "menuCommandFileNew"), Typed("sub"), TestHost.Press(DialogResult.OK))
+            shown = TestHost.Answer(Sub() TestHost.Click(form, "menuCommandFileNew"), Typed("sub"), TestHost.Press(DialogResult.OK))
             Assert.Equal("作成できませんでした。同名のファイルが存在する可能性があります", shown(1))
             form.Close()
         End Using
@@ -112,7 +98,7 @@ Public Class LocalFilesTests
             Assert.True(Directory.Exists(Path.Combine(dir, "sub")))
 
             SelectOnly(form, "sub", "a.txt")
-            TestHost.Answer(Sub() Click(form, "menuCommandDelete"), TestHost.Press(DialogResult.Yes))
+            TestHost.Answer(Sub() TestHost.Click(form, "menuCommandDelete"), TestHost.Press(DialogResult.Yes))
             Assert.False(Directory.Exists(Path.Combine(dir, "sub")))
             Assert.False(File.Exists(Path.Combine(dir, "a.txt")))
             Assert.Empty(TestHost.LocalNames(form))
@@ -125,24 +111,24 @@ Public Class LocalFilesTests
         Dim dir As String = Nothing
         Using form As MainForm = OpenOnFolder(dir)
             SelectOnly(form, "a.txt")
-            TestHost.Answer(Sub() Click(form, "menuCommandRename"), Typed("b.txt"))
+            TestHost.Answer(Sub() TestHost.Click(form, "menuCommandRename"), Typed("b.txt"))
             Assert.Equal(New String() {"sub", "b.txt"}, TestHost.LocalNames(form))
             Assert.Equal("abc", File.ReadAllText(Path.Combine(dir, "b.txt")))
 
             SelectOnly(form, "b.txt")
-            Dim shown As List(Of String) = TestHost.Answer(Sub() Click(form, "menuCommandRename"), Typed("sub"), TestHost.Press(DialogResult.OK))
+            Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuCommandRename"), Typed("sub"), TestHost.Press(DialogResult.OK))
             Assert.Equal("作成できませんでした。同名のファイルが存在する可能性があります", shown(1))
 
             ' OK is pressed on a timer of its own, so that the refusal can be answered; then the dialog is cancelled.
             SelectOnly(form, "b.txt")
-            shown = TestHost.Answer(Sub() Click(form, "menuCommandRename"),
+            shown = TestHost.Answer(Sub() TestHost.Click(form, "menuCommandRename"),
                                     Function(f As Form)
                                         TestHost.Find(Of TextBox)(f, "textDirName").Text = "  "
-                                        Later(Sub() f.DialogResult = DialogResult.OK)
+                                        TestHost.Later(Sub() f.DialogResult = DialogResult.OK)
                                         Return DialogResult.None
                                     End Function,
                                     Function(f As Form)
-                                        Later(Sub() Application.OpenForms.OfType(Of NameDialog)().First().DialogResult = DialogResult.Cancel)
+                                        TestHost.Later(Sub() Application.OpenForms.OfType(Of NameDialog)().First().DialogResult = DialogResult.Cancel)
                                         Return DialogResult.OK
                                     End Function)
             Assert.Equal("「フォルダ名」を入力してください。", shown(1))
@@ -156,7 +142,7 @@ Public Class LocalFilesTests
         Dim dir As String = Nothing
         Using form As MainForm = OpenOnFolder(dir)
             SelectOnly(form, "sub", "a.txt")
-            Dim shown As List(Of String) = TestHost.Answer(Sub() Click(form, "menuCommandSize"), TestHost.Press(DialogResult.OK))
+            Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuCommandSize"), TestHost.Press(DialogResult.OK))
             Assert.Equal("ファイル数：3  合計サイズ：2 KB" & Chr(13), shown(0))
             form.Close()
         End Using
@@ -168,13 +154,13 @@ Public Class LocalFilesTests
         Using form As MainForm = OpenOnFolder(dir)
             Dim longName As String = New String("n"c, 80) & ".txt"
             File.WriteAllText(Path.Combine(dir, longName), "")
-            Click(form, "menuToolUpdate")
+            TestHost.Click(form, "menuToolUpdate")
             SelectOnly(form)
             PressKey(form, Keys.Control Or Keys.A)
             Dim list As ListView = TestHost.Find(Of ListView)(form, "listViewL")
             Assert.Equal(3, list.SelectedItems.Count)
 
-            Click(form, "menuToolColumn")
+            TestHost.Click(form, "menuToolColumn")
             Assert.True(list.Columns(0).Width >= TextRenderer.MeasureText(longName, list.Font).Width, list.Columns(0).Width.ToString())
             form.Close()
         End Using

@@ -11,16 +11,12 @@ Public Class LogHelpTests
         Return form
     End Function
 
-    Private Sub Click(ByVal form As Form, ByVal name As String)
-        DialupTests.MenuItem(form, name).PerformClick()
-    End Sub
-
     ''' <summary>Types the file into the save dialog and presses Save: under Mono its window holds the FileDialog.</summary>
     Private Function Choose(ByVal file As String) As Func(Of Form, DialogResult)
         Return Function(f As Form)
                    Const flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
                    Dim dialog As Object = f.GetType().GetField("owner", flags).GetValue(f)
-                   LocalFilesTests.Later(Sub()
+                   TestHost.Later(Sub()
                                              CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = file
                                              CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
                                          End Sub)
@@ -32,7 +28,7 @@ Public Class LogHelpTests
     Public Sub SavesTheLogToTheFileChosen()
         Dim file As String = Path.Combine(TestHost.MakeFolder("saved"), "log.txt")
         Using form As MainForm = OpenWithLog("220 ready" & vbCrLf & "530 denied" & vbCrLf)
-            TestHost.Answer(Sub() Click(form, "menuToolLogSave"), Choose(file))
+            TestHost.Answer(Sub() TestHost.Click(form, "menuToolLogSave"), Choose(file))
             Assert.Equal("220 ready" & vbCrLf & "530 denied" & vbCrLf, IO.File.ReadAllText(file))
             form.Close()
         End Using
@@ -41,9 +37,9 @@ Public Class LogHelpTests
     <Fact>
     Public Sub AClearedLogIsNotSaved()
         Using form As MainForm = OpenWithLog("220 ready")
-            Click(form, "menuToolLogClear")
+            TestHost.Click(form, "menuToolLogClear")
             Assert.Equal(String.Empty, TestHost.Find(Of TextBox)(form, "textLog").Text)
-            Dim shown As List(Of String) = TestHost.Answer(Sub() Click(form, "menuToolLogSave"), TestHost.Press(DialogResult.OK))
+            Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuToolLogSave"), TestHost.Press(DialogResult.OK))
             Assert.Equal(New String() {"保存するログがありません"}, shown.ToArray())
             form.Close()
         End Using
@@ -53,11 +49,11 @@ Public Class LogHelpTests
     Public Sub OpensTheReadmeBesideTheProgramOrSaysItIsMissing()
         Dim readme As String = Path.Combine(Application.StartupPath, "Readme.html")
         Using form As MainForm = OpenWithLog(String.Empty)
-            Assert.Empty(TestHost.Answer(Sub() Click(form, "menuHelpReadme"), TestHost.Press(DialogResult.OK)))
+            Assert.Empty(TestHost.Answer(Sub() TestHost.Click(form, "menuHelpReadme"), TestHost.Press(DialogResult.OK)))
 
             File.Move(readme, readme & ".away")
             Try
-                Dim shown As List(Of String) = TestHost.Answer(Sub() Click(form, "menuHelpReadme"), TestHost.Press(DialogResult.OK))
+                Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuHelpReadme"), TestHost.Press(DialogResult.OK))
                 Assert.Equal(New String() {"Readme.html が見つかりません"}, shown.ToArray())
             Finally
                 File.Move(readme & ".away", readme)
@@ -70,7 +66,7 @@ Public Class LogHelpTests
     Public Sub AboutShowsTheTitleDescriptionAndLinkFromAppInfo()
         Using form As MainForm = OpenWithLog(String.Empty)
             Dim texts As New List(Of String)
-            Dim shown As List(Of String) = TestHost.Answer(Sub() Click(form, "menuHelpAbout"),
+            Dim shown As List(Of String) = TestHost.Answer(Sub() TestHost.Click(form, "menuHelpAbout"),
                                                            Function(f As Form)
                                                                For Each name As String In New String() {"labelTitle", "labelMode", "labelDescription", "linkWebsite"}
                                                                    texts.Add(TestHost.Find(Of Control)(f, name).Text)

@@ -11,7 +11,7 @@ Public Class OptionsTests
     Public Sub PermissionNumbersAndTransferModeAreKeptAcrossARestart()
         TestHost.SaveHost(TestHost.MakeFolder("options"))
         Using form As MainForm = TestHost.Open()
-            DialupTests.MenuItem(form, "menuToolPermissionNumber").PerformClick()
+            TestHost.MenuItem(form, "menuToolPermissionNumber").PerformClick()
             TransferMode(form).SelectedIndex = 2
             form.Close()
         End Using
@@ -20,7 +20,7 @@ Public Class OptionsTests
         Assert.Equal(AwPermissionFormat.Number, saved.Common.PermissionFormat)
         Assert.Equal(AwTransferMode.Binary, saved.Common.TransferMode)
         Using form As MainForm = TestHost.Open()
-            Assert.True(DialupTests.MenuItem(form, "menuToolPermissionNumber").Checked)
+            Assert.True(TestHost.MenuItem(form, "menuToolPermissionNumber").Checked)
             Assert.Equal(2, TransferMode(form).SelectedIndex)
             form.Close()
         End Using

@@ -73,4 +73,28 @@ Public Module TestHost
         Return Function(f As Form) result
     End Function
 
+    Public Function MenuItem(ByVal form As Form, ByVal name As String) As ToolStripMenuItem
+        For Each top As ToolStripMenuItem In Find(Of MenuStrip)(form, "MenuStrip1").Items
+            If top.DropDownItems.ContainsKey(name) Then Return CType(top.DropDownItems(name), ToolStripMenuItem)
+        Next
+        Return Nothing
+    End Function
+
+    Public Sub Click(ByVal form As Form, ByVal name As String)
+        MenuItem(form, name).PerformClick()
+    End Sub
+
+    ''' <summary>
+    '''   Runs act once on a timer of its own, so that a window that it opens can be answered meanwhile (Mono runs a
+    '''   dialog's closing inside the DialogResult setter, where the tick of Answer cannot answer it).
+    ''' </summary>
+    Public Sub Later(ByVal act As Action)
+        Dim timer As New Timer() With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   timer.Stop()
+                                   act()
+                               End Sub
+        timer.Start()
+    End Sub
+
 End Module
