@@ -321,6 +321,11 @@ public sealed partial class RasDialer
                 // the error is known, when the call returns. The local handle is not kept;
                 // UpdateStatus picks up the handle from enumeration.
                 error = RasDial(0, phonebook, ref dialParams, 0, null, ref connection);
+                // A failed dial may still hand back a handle, which must be hung up to release it.
+                if (error != 0 && connection != IntPtr.Zero)
+                {
+                    RasHangUp(connection);
+                }
             }
             if (error == 0)
             {
@@ -688,6 +693,12 @@ public sealed partial class RasDialer
             connections[0].Size = Marshal.SizeOf(typeof(ConnectionRecord));
             bufferSize = connections[0].Size;
             RasEnumConnections(connections, ref bufferSize, out connectionCount);
+            // With more connections than the one record, the buffer is enlarged to the size asked for.
+            if (1 < connectionCount)
+            {
+                Array.Resize(ref connections, connectionCount);
+                RasEnumConnections(connections, ref bufferSize, out connectionCount);
+            }
             if (0 < connectionCount)
             {
                 connections[0].Size = Marshal.SizeOf(typeof(ConnectionRecord));
@@ -708,6 +719,11 @@ public sealed partial class RasDialer
                 connections[0].Size = Marshal.SizeOf(typeof(ConnectionWithPath));
                 bufferSize = connections[0].Size;
                 RasEnumConnections(connections, ref bufferSize, out connectionCount);
+                if (1 < connectionCount)
+                {
+                    Array.Resize(ref connections, connectionCount);
+                    RasEnumConnections(connections, ref bufferSize, out connectionCount);
+                }
                 if (0 < connectionCount)
                 {
                     connections[0].Size = Marshal.SizeOf(typeof(ConnectionWithPath));
@@ -726,6 +742,11 @@ public sealed partial class RasDialer
                 connections[0].Size = Marshal.SizeOf(typeof(ConnectionWithGuid));
                 bufferSize = connections[0].Size;
                 RasEnumConnections(connections, ref bufferSize, out connectionCount);
+                if (1 < connectionCount)
+                {
+                    Array.Resize(ref connections, connectionCount);
+                    RasEnumConnections(connections, ref bufferSize, out connectionCount);
+                }
                 if (0 < connectionCount)
                 {
                     connections[0].Size = Marshal.SizeOf(typeof(ConnectionWithGuid));
