@@ -197,6 +197,8 @@ Public NotInheritable Class FtpClient
             ' The keep-alive thread starts only after a successful login, and each successful
             ' Connect starts a new one.
             mthKeepAlive = New Thread(AddressOf KeepAliveLoop)
+            mthKeepAlive.IsBackground = True
+            mbStayAlive = True
             mthKeepAlive.Start()
         End If
         Return anResult
@@ -249,14 +251,14 @@ Public NotInheritable Class FtpClient
         Return anResult
     End Function
 
-    Public Function NavigateTo(ByVal aPath As String) As Boolean
+    Public Function MakeDirectory(ByVal aPath As String) As Boolean
         SetState(FtpState.Busy)
         Dim anResult As Boolean = MakeDirectoryInternal(aPath)
         SetState(FtpState.Idle)
         Return anResult
     End Function
 
-    Public Function ItemExists(ByVal aPath As String) As Boolean
+    Public Function DeleteFile(ByVal aPath As String) As Boolean
         SetState(FtpState.Busy)
         Dim anResult As Boolean = DeleteFileInternal(aPath)
         SetState(FtpState.Idle)
@@ -583,7 +585,7 @@ Public NotInheritable Class FtpClient
         Dim anResult As Boolean = True
 
         ' The quit reply decides the result, but the sockets are closed in any case. Without an
-        ' open connection SendCommand fails and closing the missing stream throws, so the result
+        ' open connection SendCommand fails and closing the missing client throws, so the result
         ' is False.
         Dim anSent As Boolean = SendCommand(ResourceStrings.GetString(-428423252), True)
         anText = GetResponse()
@@ -595,7 +597,7 @@ Public NotInheritable Class FtpClient
         'close all connection stuff
         Try
             'close till all streams are closed
-            Me.mnsStream.Close()
+            If Me.mnsStream IsNot Nothing Then Me.mnsStream.Close()
             'close client
             Me.mtcClient.Close()
         Catch ex As Exception
@@ -617,7 +619,7 @@ Public NotInheritable Class FtpClient
         'close connection without sending quit command
         Try
             'close till all streams are closed
-            Me.mnsStream.Close()
+            If Me.mnsStream IsNot Nothing Then Me.mnsStream.Close()
             'close client
             Me.mtcClient.Close()
         Catch ex As Exception
@@ -1467,6 +1469,7 @@ Public NotInheritable Class FtpClient
             anSent = SendCommand(ResourceStrings.GetString(-428423936) & anArgument, True)
             anResponse = GetResponse()
             If Not anSent OrElse Not anResponse.StartsWith(ResourceStrings.GetString(-428423292)) Then
+                anListener.Stop()
                 Return Nothing
             End If
             ' The transfer command is sent only after the listener address has been announced, and
@@ -1478,6 +1481,7 @@ Public NotInheritable Class FtpClient
             End If
             anResponse = GetResponse()
             If Not anSent OrElse Not anResponse.StartsWith(ResourceStrings.GetString(-428423924)) Then
+                anListener.Stop()
                 Return Nothing
             End If
             Dim anStart As Long = DateTime.Now.Ticks
@@ -1488,7 +1492,11 @@ Public NotInheritable Class FtpClient
             Loop Until anListener.Pending() OrElse miTimeout * 10000L < DateTime.Now.Ticks - anStart
             If anListener.Pending() Then
                 anClient = anListener.AcceptTcpClient()
+                anListener.Stop()
             Else
+                ' The preliminary reply came, so the final one is read before the next command.
+                anListener.Stop()
+                GetResponse()
                 Return Nothing
             End If
         Else
@@ -1526,6 +1534,7 @@ Public NotInheritable Class FtpClient
             End If
             anResponse = GetResponse()
             If Not anSent OrElse Not anResponse.StartsWith(ResourceStrings.GetString(-428423924)) Then
+                anClient.Close()
                 Return Nothing
             End If
         End If
@@ -1663,7 +1672,6 @@ Public NotInheritable Class FtpClient
     End Function
 
     Private Sub KeepAliveLoop()
-        mbStayAlive = True
         ' This thread never touches the connection. It only raises mbStayAliveActive when the
         ' client was idle both before and after a full interval, and the next SendCommand on the
         ' caller's thread sends the keep-alive. If no further calls are made, nothing is sent.
