@@ -173,6 +173,8 @@ Public NotInheritable Class FtpClient
         SetStatus(GuardResult.Normal)
         If blnReturn Then
             AwThread = New Thread(AddressOf KeepAliveWork)
+            AwThread.IsBackground = True
+            WorkerTranfer = True
             AwThread.Start()
         End If
         Return blnReturn
@@ -521,6 +523,8 @@ Public NotInheritable Class FtpClient
 
         blnCanIssue = True
 
+        'A connection still open from before is closed, not left behind.
+        If Me.tcpFTP IsNot Nothing Then Me.tcpFTP.Close()
         Me.tcpFTP = New TcpClient
         Me.tcpFTP.SendTimeout = MsgTimeOut
         Me.tcpFTP.ReceiveTimeout = MsgTimeOut
@@ -642,7 +646,7 @@ Public NotInheritable Class FtpClient
         If Not blnResponse OrElse Not strResponse.StartsWith(StringResources.aaf(322693022)) Then blnResponse = False
 
         Try
-            Me.strmPI.Close()
+            If Me.strmPI IsNot Nothing Then Me.strmPI.Close()
             Me.tcpFTP.Close()
         Catch
             blnResponse = False
@@ -660,7 +664,7 @@ Public NotInheritable Class FtpClient
         'Datentransfer abbrechen und Verbindung trennen
 
         Try
-            Me.strmPI.Close()
+            If Me.strmPI IsNot Nothing Then Me.strmPI.Close()
             Me.tcpFTP.Close()
         Catch
         Finally
@@ -1308,7 +1312,7 @@ Public NotInheritable Class FtpClient
                                 .IsDirectory = True
                                 .FileName = strItmName
                                 Try
-                                    .FileLength = Integer.Parse(stcList(4))
+                                    .FileLength = Long.Parse(stcList(4))
                                 Catch
                                 End Try
                                 .FileExtension = String.Empty
@@ -1327,7 +1331,7 @@ Public NotInheritable Class FtpClient
                             .IsDirectory = False
                             .FileName = strItmName
                             Try
-                                .FileLength = Integer.Parse(stcList(4))
+                                .FileLength = Long.Parse(stcList(4))
                             Catch
                             End Try
                             .FileExtension = Path.GetExtension(strItmName).TrimStart("."c)
@@ -1371,7 +1375,7 @@ Public NotInheritable Class FtpClient
                         .IsDirectory = False
                         .FileName = strItmName
                         Try
-                            .FileLength = Integer.Parse(stcList(2))
+                            .FileLength = Long.Parse(stcList(2))
                         Catch
                         End Try
                         .FileExtension = Path.GetExtension(strItmName).TrimStart("."c)
@@ -1525,7 +1529,10 @@ Public NotInheritable Class FtpClient
 
             blnResponse = Me.CMD_Send(StringResources.aaf(322691423) & strData, True)
             strResponse = Me.CMD_Reply()
-            If Not blnResponse OrElse Not strResponse.StartsWith(StringResources.aaf(322693022)) Then Return Nothing
+            If Not blnResponse OrElse Not strResponse.StartsWith(StringResources.aaf(322693022)) Then
+                lstDT.Stop()
+                Return Nothing
+            End If
 
             'Befehl übertragen
             If AddOnCommand = String.Empty Then
@@ -1534,7 +1541,10 @@ Public NotInheritable Class FtpClient
                 blnResponse = Me.CMD_Send(Command & StringResources.aaf(322693014) & AddOnCommand, True)
             End If
             strResponse = Me.CMD_Reply()
-            If Not blnResponse OrElse Not strResponse.StartsWith(StringResources.aaf(322691427)) Then Return Nothing
+            If Not blnResponse OrElse Not strResponse.StartsWith(StringResources.aaf(322691427)) Then
+                lstDT.Stop()
+                Return Nothing
+            End If
 
             'Daten empfangen
             lngTime = DateTime.Now.Ticks
@@ -1548,7 +1558,11 @@ Public NotInheritable Class FtpClient
 
             If lstDT.Pending() Then
                 tcp = lstDT.AcceptTcpClient
+                lstDT.Stop()
             Else
+                'No connection came: the final reply that follows the preliminary one is read.
+                lstDT.Stop()
+                Me.CMD_Reply()
                 Return Nothing
             End If
 
@@ -1582,7 +1596,10 @@ Public NotInheritable Class FtpClient
                 blnResponse = Me.CMD_Send(Command & StringResources.aaf(322693014) & AddOnCommand, True)
             End If
             strResponse = Me.CMD_Reply()
-            If Not blnResponse OrElse Not strResponse.StartsWith(StringResources.aaf(322691427)) Then Return Nothing
+            If Not blnResponse OrElse Not strResponse.StartsWith(StringResources.aaf(322691427)) Then
+                tcp.Close()
+                Return Nothing
+            End If
 
         End If
 
@@ -1602,9 +1619,9 @@ Public NotInheritable Class FtpClient
 
                 Select Case Me.m_securityMode
                     Case AwSecurityMode.SSL
-                        authenticatedStream.AuthenticateAsClient(Host, Nothing, SslProtocols.Ssl3, False)
+                        authenticatedStream.AuthenticateAsClient(Host, Nothing, SslProtocols.Tls12, False)
                     Case AwSecurityMode.TLS
-                        authenticatedStream.AuthenticateAsClient(Host, Nothing, SslProtocols.Tls, False)
+                        authenticatedStream.AuthenticateAsClient(Host, Nothing, SslProtocols.Tls12, False)
                 End Select
                 Return authenticatedStream
             End If
@@ -1624,14 +1641,17 @@ Public NotInheritable Class FtpClient
 
                 Select Case Me.m_securityMode
                     Case AwSecurityMode.SSL
-                        authenticatedStream.AuthenticateAsClient(Host, Nothing, SslProtocols.Ssl3, False)
+                        authenticatedStream.AuthenticateAsClient(Host, Nothing, SslProtocols.Tls12, False)
                     Case AwSecurityMode.TLS
-                        authenticatedStream.AuthenticateAsClient(Host, Nothing, SslProtocols.Tls, False)
+                        authenticatedStream.AuthenticateAsClient(Host, Nothing, SslProtocols.Tls12, False)
                 End Select
                 Return authenticatedStream
             End If
             Return TCP.GetStream
         Catch
+            'The server has accepted the transfer: the data socket is closed and its final reply read.
+            TCP.Close()
+            Me.CMD_Reply()
             Return Nothing
         End Try
     End Function
@@ -1761,7 +1781,6 @@ Public NotInheritable Class FtpClient
 
     Private Sub KeepAliveWork()
         'Keep Alive Timer
-        WorkerTranfer = True
         Do While WorkerTranfer
             If Me.m_keepAliveEnabled Then
                 If Me.m_Status = GuardResult.Normal Then
