@@ -236,12 +236,13 @@ Public NotInheritable Class FolderBrowser
     Private Function BrowseCallbackProc(ByVal hwnd As IntPtr, ByVal msg As Integer, ByVal lParam As Integer, ByVal lpData As Integer) As Integer
         ' BFFM_INITIALIZED
         If msg = 1 Then
-            If m_initialPath <> String.Empty Then
-                SetWindowText(hwnd, m_initialPath)
+            ' The new dialog style has no status line, so the status text is shown as the caption.
+            If m_statusText <> String.Empty Then
+                SetWindowText(hwnd, m_statusText)
             End If
             ' BFFM_SETSELECTIONA
-            If m_statusText <> String.Empty Then
-                SendMessage(hwnd, 1126, 1, m_statusText)
+            If m_initialPath <> String.Empty Then
+                SendMessage(hwnd, 1126, 1, m_initialPath)
             End If
         End If
         Return (0)

@@ -192,7 +192,10 @@ Public NotInheritable Class MainForm
         di = Directory.GetFiles(dummyFileDirectorPath)
         Dim s As String
         For Each s In di
-            File.Delete(s)
+            Try
+                File.Delete(s)
+            Catch
+            End Try
         Next s
 
         'clean objects and collect trash.
@@ -751,6 +754,7 @@ Public NotInheritable Class MainForm
                     Try
                         Directory.CreateDirectory(newDir)
                     Catch
+                        MessageBox.Show(errMessage, "Notice", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
                     Me.ListFolder()
                     Me.SetButtonState()
@@ -811,8 +815,9 @@ Public NotInheritable Class MainForm
                     Me.Cursor = Cursors.WaitCursor
 
                     Try
-                        File.Create(newDir)
+                        File.Create(newDir).Close()
                     Catch
+                        MessageBox.Show(errMessage, "Notice", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
                     Me.ListFolder()
                     Me.SetButtonState()
@@ -831,7 +836,7 @@ Public NotInheritable Class MainForm
                 Dim uid As Guid = System.Guid.NewGuid()
                 Dim rnt As TransferOutcome
                 Dim localPath As String = dummyFileDirectorPath & "\" & uid.ToString
-                File.Create(localPath)
+                File.Create(localPath).Close()
                 Call System.GC.Collect()
                 Call System.GC.WaitForPendingFinalizers()
                 rnt = ftpCom.UploadFile(localPath, Me.currentDirH & "/" & fr.GetFolderName(), AwTransferMode.Auto, True)
@@ -978,6 +983,7 @@ Public NotInheritable Class MainForm
                         Try
                             Directory.Move(Me.currentDirL & "\" & lvit.FileName, renewDir)
                         Catch
+                            MessageBox.Show(errMessage, "Notice", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End Try
 
                         Me.ListFolder()
@@ -1418,7 +1424,7 @@ Public NotInheritable Class MainForm
         If ftpCom.GetState() = GuardResult.Busy Then Exit Sub
 
         Dim dirOpen As FolderBrowser = New FolderBrowser()
-        Dim path As String = dirOpen.SelectFolder("フォルダの参照", "参照するフォルダを選択してください", Me.currentDirL)
+        Dim path As String = dirOpen.SelectFolder(Me.currentDirL, "参照するフォルダを選択してください", "フォルダの参照")
 
         If Not path = String.Empty Then
             Me.Cursor = Cursors.WaitCursor
@@ -1552,10 +1558,12 @@ Public NotInheritable Class MainForm
         Dim totalCount As Integer = e.GetTotal()
         transferredBytes = e.GetBytesTransferred()
 
-        Me.toolStripProgress1.Maximum = CInt(e.GetTotalBytes())
+        'Sizes over 2 GB are scaled down to fit the bar's Integer range.
+        Dim scale As Long = e.GetTotalBytes() \ Integer.MaxValue + 1
+        Me.toolStripProgress1.Maximum = CInt(e.GetTotalBytes() \ scale)
 
-        If CInt(e.GetElapsed()) <= Me.toolStripProgress1.Maximum Then
-            Me.toolStripProgress1.Value = CInt(e.GetElapsed())
+        If e.GetElapsed() \ scale <= Me.toolStripProgress1.Maximum Then
+            Me.toolStripProgress1.Value = CInt(e.GetElapsed() \ scale)
         End If
 
         message = String.Empty
@@ -1747,7 +1755,14 @@ Public NotInheritable Class MainForm
             Exit Sub
         End If
 
-        Dim folders As String() = Directory.GetDirectories(Me.currentDirL)
+        Dim folders As String()
+        Try
+            folders = Directory.GetDirectories(Me.currentDirL)
+        Catch
+            'A folder that cannot be read is shown empty.
+            Me.listViewL.EndUpdate()
+            Exit Sub
+        End Try
         Array.Sort(folders)
         Dim files As String()
         Dim di As DirectoryInfo

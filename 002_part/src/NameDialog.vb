@@ -16,6 +16,7 @@ Public NotInheritable Class NameDialog
     Dim g As Graphics = Me.CreateGraphics()
     g.PageUnit = GraphicsUnit.Pixel
     Dim tmpLabelWidth As Integer = g.MeasureString(ipLabelText, Me.labelInfo.Font).Width
+    g.Dispose()
 
     '表示上余裕を持たせる（範囲外のため）
     tmpLabelWidth = tmpLabelWidth + 40

@@ -57,6 +57,7 @@ Public Class LocalFilesTests
 
             TestHost.Find(Of Button)(form, "buttonBrowseL").PerformClick()
             Assert.Equal(Path.Combine(dir, "sub"), TestHost.Find(Of TextBox)(form, "listTextL").Text)
+            Assert.Equal(dir, New FolderBrowser().SelectFolder(dir, "参照するフォルダを選択してください", String.Empty))
 
             TestHost.Find(Of Button)(form, "buttonUpL").PerformClick()
             Assert.Equal(New String() {"sub", "a.txt"}, TestHost.LocalNames(form))
