@@ -878,6 +878,7 @@ Public NotInheritable Class MainForm
 
                 Dim lvit As FileEntry
                 Dim filePath As String
+                Dim isSuccess As Boolean = True
 
                 Me.Cursor = Cursors.WaitCursor
 
@@ -887,16 +888,25 @@ Public NotInheritable Class MainForm
 
                     lvit = CType(selectedItem.Tag, FileEntry)
                     filePath = Me.currentDirL & "\" & lvit.FileName
-                    If lvit.IsDirectory Then
-                        Directory.Delete(filePath, True)
-                    Else
-                        File.Delete(filePath)
-                    End If
+                    Try
+                        If lvit.IsDirectory Then
+                            Directory.Delete(filePath, True)
+                        Else
+                            File.Delete(filePath)
+                        End If
+                    Catch
+                        isSuccess = False
+                    End Try
 
                 Next
 
                 Me.ListFolder()
                 Me.SetButtonState()
+
+                If Not isSuccess Then
+                    Me.textLog.AppendText("転送エラーが発生しました。" & vbCrLf)
+                End If
+
                 Me.Cursor = Cursors.Default
 
             End If

@@ -98,11 +98,16 @@ Public Class LocalFilesTests
             Assert.Equal("本当に削除してよろしいですか？", shown(0))
             Assert.True(Directory.Exists(Path.Combine(dir, "sub")))
 
-            SelectOnly(form, "sub", "a.txt")
+            ' A folder gone since the list was read is reported, and the rest of the selection is still deleted.
+            Directory.CreateDirectory(Path.Combine(dir, "gone"))
+            TestHost.Click(form, "menuToolUpdate")
+            Directory.Delete(Path.Combine(dir, "gone"))
+            SelectOnly(form, "gone", "sub", "a.txt")
             TestHost.Answer(Sub() TestHost.Click(form, "menuCommandDelete"), TestHost.Press(DialogResult.Yes))
             Assert.False(Directory.Exists(Path.Combine(dir, "sub")))
             Assert.False(File.Exists(Path.Combine(dir, "a.txt")))
             Assert.Empty(TestHost.LocalNames(form))
+            Assert.EndsWith("転送エラーが発生しました。" & vbCrLf, TestHost.Find(Of TextBox)(form, "textLog").Text)
             form.Close()
         End Using
     End Sub

@@ -520,7 +520,8 @@ Public NotInheritable Class FtpClient
         'ready to send the first command
         mbCommandReady = True
 
-        'create a new connection client
+        'create a new connection client; one still open from before is closed, not left behind
+        If Me.mtcClient IsNot Nothing Then Me.mtcClient.Close()
         Me.mtcClient = New TcpClient()
         ' The timeout applies to each send and receive on the control connection, not only to
         ' connecting. It is read here and whenever a data connection opens, so a change takes
