@@ -168,8 +168,12 @@ Public NotInheritable Class DesCipher
         des.IV = key
         desdec = des.CreateDecryptor()
 
-        bytDecrypt = desdec.TransformFinalBlock(data, 0, data.Length)
-        desdec.Dispose()
+        Try
+            bytDecrypt = desdec.TransformFinalBlock(data, 0, data.Length)
+        Finally
+            desdec.Dispose()
+            des.Dispose()
+        End Try
 
         Return (bytDecrypt)
     End Function
