@@ -4,7 +4,7 @@ using System.Windows.Forms;
 public sealed partial class PermissionDialog : System.Windows.Forms.Form
 {
 
-	private bool m_flag;
+	private bool m_settingBoxes;
 	private string strMode = string.Empty;
 	private string strChmod = string.Empty;
 
@@ -61,7 +61,7 @@ public sealed partial class PermissionDialog : System.Windows.Forms.Form
 	/// <remarks></remarks>
 	private void f_Check_CheckedChenged(object sender, EventArgs e)
 	{
-		if (!m_flag) {
+		if (!m_settingBoxes) {
 			f_value_calc();
 			f_value_check();
 		}
@@ -124,11 +124,11 @@ public sealed partial class PermissionDialog : System.Windows.Forms.Form
 	{
 		// Setting Checked below raises CheckedChanged. Without this guard, each assignment would
 		// recompute the mode from boxes that are only partly updated.
-		m_flag = true;
+		m_settingBoxes = true;
 		this.txtAccessModeValue.Text = strMode;
 		this.txtAccessModeChmod.Text = strChmod;
 
-		if ((strChmod == string.Empty)) {
+		if (strChmod == string.Empty) {
 			this.chkUsrR.Checked = false;
 			this.chkUsrW.Checked = false;
 			this.chkUsrX.Checked = false;
@@ -187,7 +187,7 @@ public sealed partial class PermissionDialog : System.Windows.Forms.Form
 				this.chkAllX.Checked = false;
 			}
 		}
-		m_flag = false;
+		m_settingBoxes = false;
 	}
 
 	/// <summary>
