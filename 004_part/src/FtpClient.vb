@@ -1490,7 +1490,7 @@ Public NotInheritable Class FtpClient
                 Dim anCursor As Cursor = Cursor.Current
                 Application.DoEvents()
                 Cursor.Current = anCursor
-            Loop Until anListener.Pending() OrElse miTimeout * 10000L < DateTime.Now.Ticks - anStart
+            Loop Until anListener.Pending() OrElse miTimeout * TimeSpan.TicksPerMillisecond < DateTime.Now.Ticks - anStart
             If anListener.Pending() Then
                 anClient = anListener.AcceptTcpClient()
                 anListener.Stop()
@@ -1689,7 +1689,7 @@ Public NotInheritable Class FtpClient
                         ' A tick is 100 ns, so milliseconds times 10,000 gives ticks: the default
                         ' 10000 ms is 100,000,000 ticks, or 10 seconds. The Long factor keeps the
                         ' product from overflowing Integer for intervals above 214,748 ms.
-                        anInterval = miAutoKeepAliveTimeout * 10000L
+                        anInterval = miAutoKeepAliveTimeout * TimeSpan.TicksPerMillisecond
                         If anInterval < anNow - anStart Then
                             Exit Do
                         End If
