@@ -980,9 +980,8 @@ Public NotInheritable Class FtpClient
                     Return TransferResult.Cancelled
                 End If
                 Dim anInfo As New DirectoryInfo(anDirectory)
-                Dim anLocalDirectory As String = anDirectory
                 Dim anRemoteDirectory As String = aRemotePath & ResourceStrings.GetString(-428424082) & anInfo.Name
-                Dim anDirectoryResult As TransferResult = UploadDirectoryInternal(aTransferName, anLocalDirectory, anRemoteDirectory, aFileIndex, aFileCount, aTotalSize, aTotalTransferred, aMode, aNotify, True)
+                Dim anDirectoryResult As TransferResult = UploadDirectoryInternal(aTransferName, anDirectory, anRemoteDirectory, aFileIndex, aFileCount, aTotalSize, aTotalTransferred, aMode, aNotify, True)
                 If anDirectoryResult = TransferResult.Cancelled Then
                     Return TransferResult.Cancelled
                 End If
@@ -1761,8 +1760,7 @@ Public NotInheritable Class FtpClient
                 anYear = Integer.Parse(aTimeOrYear)
                 anResult = New DateTime(anYear, anMonth, anDay)
             Else
-                Dim anNow As DateTime = DateTime.Now
-                anYear = anNow.Year
+                anYear = DateTime.Now.Year
                 anHour = Integer.Parse(aTimeOrYear.Split(":"c)(0))
                 anMinute = Integer.Parse(aTimeOrYear.Split(":"c)(1))
                 anResult = New DateTime(anYear, anMonth, anDay, anHour, anMinute, 0)
