@@ -155,7 +155,7 @@ Public NotInheritable Class FtpClient
     End Property
 
     'multithread stay alive if last reactivation date too old
-    Private mbStayAliveActive As Boolean
+    Private mbKeepAliveDue As Boolean
 
     'the next command may be sent
     Private mbCommandReady As Boolean = True
@@ -1561,12 +1561,12 @@ Public NotInheritable Class FtpClient
         If mnsStream Is Nothing Then
             Return False
         End If
-        If mbStayAliveActive Then
+        If mbKeepAliveDue Then
             ' The flag is cleared before KeepAlive runs because KeepAlive itself calls
             ' SendCommand, and with the flag still set that call would enter KeepAlive again. The
             ' keep-alive exchange is sent only from here, ahead of a real command, and never by
             ' the background thread.
-            mbStayAliveActive = False
+            mbKeepAliveDue = False
             If Not KeepAlive() Then
                 Return False
             End If
@@ -1672,7 +1672,7 @@ Public NotInheritable Class FtpClient
     End Function
 
     Private Sub KeepAliveLoop()
-        ' This thread never touches the connection. It only raises mbStayAliveActive when the
+        ' This thread never touches the connection. It only raises mbKeepAliveDue when the
         ' client was idle both before and after a full interval, and the next SendCommand on the
         ' caller's thread sends the keep-alive. If no further calls are made, nothing is sent.
         Do While mbStayAlive
@@ -1694,19 +1694,19 @@ Public NotInheritable Class FtpClient
                         End If
                     Loop
                     If meState = FtpState.Idle Then
-                        mbStayAliveActive = True
+                        mbKeepAliveDue = True
                     Else
-                        mbStayAliveActive = False
+                        mbKeepAliveDue = False
                     End If
                 Else
-                    mbStayAliveActive = False
+                    mbKeepAliveDue = False
                 End If
             Else
-                mbStayAliveActive = False
+                mbKeepAliveDue = False
             End If
             Thread.Sleep(100)
         Loop
-        mbStayAliveActive = False
+        mbKeepAliveDue = False
     End Sub
 
     Private Function KeepAlive() As Boolean
