@@ -155,7 +155,7 @@ Public NotInheritable Class FtpClient
     End Property
 
     'multithread stay alive if last reactivation date too old
-    Private mbStayAliveActive As Boolean
+    Private mbKeepAliveDue As Boolean
 
     'the next command may be sent
     Private mbCommandReady As Boolean = True
@@ -980,9 +980,8 @@ Public NotInheritable Class FtpClient
                     Return TransferResult.Cancelled
                 End If
                 Dim anInfo As New DirectoryInfo(anDirectory)
-                Dim anLocalDirectory As String = anDirectory
                 Dim anRemoteDirectory As String = aRemotePath & ResourceStrings.GetString(-428424082) & anInfo.Name
-                Dim anDirectoryResult As TransferResult = UploadDirectoryInternal(aTransferName, anLocalDirectory, anRemoteDirectory, aFileIndex, aFileCount, aTotalSize, aTotalTransferred, aMode, aNotify, True)
+                Dim anDirectoryResult As TransferResult = UploadDirectoryInternal(aTransferName, anDirectory, anRemoteDirectory, aFileIndex, aFileCount, aTotalSize, aTotalTransferred, aMode, aNotify, True)
                 If anDirectoryResult = TransferResult.Cancelled Then
                     Return TransferResult.Cancelled
                 End If
@@ -1490,7 +1489,7 @@ Public NotInheritable Class FtpClient
                 Dim anCursor As Cursor = Cursor.Current
                 Application.DoEvents()
                 Cursor.Current = anCursor
-            Loop Until anListener.Pending() OrElse miTimeout * 10000L < DateTime.Now.Ticks - anStart
+            Loop Until anListener.Pending() OrElse miTimeout * TimeSpan.TicksPerMillisecond < DateTime.Now.Ticks - anStart
             If anListener.Pending() Then
                 anClient = anListener.AcceptTcpClient()
                 anListener.Stop()
@@ -1562,12 +1561,12 @@ Public NotInheritable Class FtpClient
         If mnsStream Is Nothing Then
             Return False
         End If
-        If mbStayAliveActive Then
+        If mbKeepAliveDue Then
             ' The flag is cleared before KeepAlive runs because KeepAlive itself calls
             ' SendCommand, and with the flag still set that call would enter KeepAlive again. The
             ' keep-alive exchange is sent only from here, ahead of a real command, and never by
             ' the background thread.
-            mbStayAliveActive = False
+            mbKeepAliveDue = False
             If Not KeepAlive() Then
                 Return False
             End If
@@ -1673,7 +1672,7 @@ Public NotInheritable Class FtpClient
     End Function
 
     Private Sub KeepAliveLoop()
-        ' This thread never touches the connection. It only raises mbStayAliveActive when the
+        ' This thread never touches the connection. It only raises mbKeepAliveDue when the
         ' client was idle both before and after a full interval, and the next SendCommand on the
         ' caller's thread sends the keep-alive. If no further calls are made, nothing is sent.
         Do While mbStayAlive
@@ -1689,25 +1688,25 @@ Public NotInheritable Class FtpClient
                         ' A tick is 100 ns, so milliseconds times 10,000 gives ticks: the default
                         ' 10000 ms is 100,000,000 ticks, or 10 seconds. The Long factor keeps the
                         ' product from overflowing Integer for intervals above 214,748 ms.
-                        anInterval = miAutoKeepAliveTimeout * 10000L
+                        anInterval = miAutoKeepAliveTimeout * TimeSpan.TicksPerMillisecond
                         If anInterval < anNow - anStart Then
                             Exit Do
                         End If
                     Loop
                     If meState = FtpState.Idle Then
-                        mbStayAliveActive = True
+                        mbKeepAliveDue = True
                     Else
-                        mbStayAliveActive = False
+                        mbKeepAliveDue = False
                     End If
                 Else
-                    mbStayAliveActive = False
+                    mbKeepAliveDue = False
                 End If
             Else
-                mbStayAliveActive = False
+                mbKeepAliveDue = False
             End If
             Thread.Sleep(100)
         Loop
-        mbStayAliveActive = False
+        mbKeepAliveDue = False
     End Sub
 
     Private Function KeepAlive() As Boolean
@@ -1761,8 +1760,7 @@ Public NotInheritable Class FtpClient
                 anYear = Integer.Parse(aTimeOrYear)
                 anResult = New DateTime(anYear, anMonth, anDay)
             Else
-                Dim anNow As DateTime = DateTime.Now
-                anYear = anNow.Year
+                anYear = DateTime.Now.Year
                 anHour = Integer.Parse(aTimeOrYear.Split(":"c)(0))
                 anMinute = Integer.Parse(aTimeOrYear.Split(":"c)(1))
                 anResult = New DateTime(anYear, anMonth, anDay, anHour, anMinute, 0)
