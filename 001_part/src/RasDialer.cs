@@ -213,7 +213,7 @@ public sealed partial class RasDialer
     {
         // A null phonebook means the system default phonebook. The other one-argument wrappers
         // below rely on the same rule.
-        return GetEntryNames((string)null);
+        return GetEntryNames(null);
     }
 
     public string[] GetEntryNames(string phonebook)
@@ -297,7 +297,7 @@ public sealed partial class RasDialer
 
     public bool DialEntryByName(string entryName)
     {
-        return DialEntry((string)null, entryName);
+        return DialEntry(null, entryName);
     }
 
     public bool DialEntry(string phonebook, string entryName)
@@ -338,7 +338,7 @@ public sealed partial class RasDialer
 
     public bool ShowNewEntryDialog(IntPtr owner)
     {
-        return ShowEntryDialog(owner, (string)null);
+        return ShowEntryDialog(owner, null);
     }
 
     public bool ShowEntryDialog(IntPtr owner, string phonebook)
@@ -369,7 +369,7 @@ public sealed partial class RasDialer
 
     public bool DeleteDefaultBookEntry(string entryName)
     {
-        return DeleteEntry((string)null, entryName);
+        return DeleteEntry(null, entryName);
     }
 
     public bool DeleteEntry(string phonebook, string entryName)
@@ -388,7 +388,7 @@ public sealed partial class RasDialer
     /// </summary>
     public bool SetDefaultBookEntryProperties(string sourcePhonebook, string entryName)
     {
-        return ApplyEntryProperties(sourcePhonebook, (string)null, entryName);
+        return ApplyEntryProperties(sourcePhonebook, null, entryName);
     }
 
     /// <summary>
@@ -396,7 +396,7 @@ public sealed partial class RasDialer
     /// </summary>
     public bool SetDefaultBookDialParams(string destinationPhonebook, string entryName)
     {
-        return ApplyEntryProperties((string)null, destinationPhonebook, entryName);
+        return ApplyEntryProperties(null, destinationPhonebook, entryName);
     }
 
     public bool ApplyEntryProperties(string sourcePhonebook, string destinationPhonebook, string entryName)
@@ -468,7 +468,7 @@ public sealed partial class RasDialer
 
     public bool RenameDefaultBookEntry(string oldEntryName, string newEntryName)
     {
-        return RenameEntry((string)null, oldEntryName, newEntryName);
+        return RenameEntry(null, oldEntryName, newEntryName);
     }
 
     public bool RenameEntry(string phonebook, string oldEntryName, string newEntryName)
@@ -484,7 +484,7 @@ public sealed partial class RasDialer
 
     public bool EditEntryWithDefaultBook(IntPtr owner, string entryName)
     {
-        return EditEntry(owner, (string)null, entryName);
+        return EditEntry(owner, null, entryName);
     }
 
     public bool EditEntry(IntPtr owner, string phonebook, string entryName)
@@ -512,7 +512,7 @@ public sealed partial class RasDialer
 
     public string GetDefaultDialUserName(string entryName)
     {
-        return GetDialUserName((string)null, entryName);
+        return GetDialUserName(null, entryName);
     }
 
     public string GetDialUserName(string phonebook, string entryName)
@@ -529,7 +529,7 @@ public sealed partial class RasDialer
 
     public string GetDefaultDialPassword(string entryName)
     {
-        return GetDialPassword((string)null, entryName);
+        return GetDialPassword(null, entryName);
     }
 
     public string GetDialPassword(string phonebook, string entryName)
@@ -545,7 +545,7 @@ public sealed partial class RasDialer
 
     public string GetDefaultLocalPhoneNumber(string entryName)
     {
-        return GetLocalPhoneNumber((string)null, entryName);
+        return GetLocalPhoneNumber(null, entryName);
     }
 
     public string GetLocalPhoneNumber(string phonebook, string entryName)
@@ -562,7 +562,7 @@ public sealed partial class RasDialer
 
     public string GetDefaultDeviceName(string entryName)
     {
-        return GetDeviceName((string)null, entryName);
+        return GetDeviceName(null, entryName);
     }
 
     public string GetDeviceName(string phonebook, string entryName)
@@ -617,7 +617,7 @@ public sealed partial class RasDialer
 
     public bool SetDefaultDialUserName(string entryName, string userName)
     {
-        return SetDialUserName((string)null, entryName, userName);
+        return SetDialUserName(null, entryName, userName);
     }
 
     public bool SetDialUserName(string phonebook, string entryName, string userName)
@@ -644,7 +644,7 @@ public sealed partial class RasDialer
 
     public bool SetDefaultDialPassword(string entryName, string password)
     {
-        return SetDialPassword((string)null, entryName, password);
+        return SetDialPassword(null, entryName, password);
     }
 
     public bool SetDialPassword(string phonebook, string entryName, string password)
