@@ -9,27 +9,27 @@ public sealed class DirectoryMeasurer
 	{
 	}
 
-	public static DirectoryTotals Measure(DirectoryInfo directoryinfo, bool includeSubFolder)
+	public static DirectoryTotals Measure(DirectoryInfo directory, bool includeSubFolder)
 	{
 		DirectoryTotals result = default(DirectoryTotals);
 		result.FileCount = 0;
 		result.TotalBytes = 0L;
 		// A missing folder yields zero files and zero bytes rather than an error.
-		if (directoryinfo.Exists)
+		if (directory.Exists)
 		{
-			result.FileCount += directoryinfo.GetFiles().Length;
-			FileInfo[] files = directoryinfo.GetFiles();
+			result.FileCount += directory.GetFiles().Length;
+			FileInfo[] files = directory.GetFiles();
 			foreach (FileInfo fileInfo in files)
 			{
 				result.TotalBytes += fileInfo.Length;
 			}
 			if (includeSubFolder)
 			{
-				DirectoryInfo[] directories = directoryinfo.GetDirectories();
-				foreach (DirectoryInfo directoryinfo2 in directories)
+				DirectoryInfo[] directories = directory.GetDirectories();
+				foreach (DirectoryInfo subDirectory in directories)
 				{
 					// Passing true keeps recursion going, so every nested level is counted.
-					DirectoryTotals dirSummary = DirectoryMeasurer.Measure(directoryinfo2, true);
+					DirectoryTotals dirSummary = DirectoryMeasurer.Measure(subDirectory, true);
 					result.FileCount += dirSummary.FileCount;
 					result.TotalBytes += dirSummary.TotalBytes;
 				}
