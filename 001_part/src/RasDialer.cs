@@ -791,7 +791,7 @@ public sealed partial class RasDialer
             }
             // Ticks divided by 10000 gives milliseconds, matching the unit of ConnectDuration. For
             // example, 25,000,000 elapsed ticks gives 2500.
-            connectDuration = (int)((DateTime.Now.Ticks - connectStartTicks) / 10000L);
+            connectDuration = (int)((DateTime.Now.Ticks - connectStartTicks) / TimeSpan.TicksPerMillisecond);
             RegistryKey key = Registry.DynData.OpenSubKey(StringTable.yh(1696042604), false);
             if (key != null)
             {
