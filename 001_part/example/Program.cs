@@ -37,7 +37,7 @@ internal static class Program
         dialer.RefreshStatus();
         Console.WriteLine("Connected: " + dialer.GetIsConnected() + ", hang up: " + dialer.Disconnect());
 
-        Console.WriteLine("Copy Office into " + other + ": " + dialer.ApplyEntryPropertiesFromDefaultBook(other, "Office"));
+        Console.WriteLine("Copy Office into " + other + ": " + dialer.SetDefaultBookDialParams(other, "Office"));
         Console.WriteLine("There: " + string.Join(", ", dialer.GetEntryNames(other)) + ", user name " + dialer.GetDialUserName(other, "Office") + ", device " + dialer.GetDeviceName(other, "Office"));
         Console.WriteLine("Delete Office: " + dialer.DeleteDefaultBookEntry("Office") + ", again: " + dialer.DeleteDefaultBookEntry("Office"));
         Console.WriteLine("Entries left: " + (dialer.GetAllEntryNames() == null ? "(none)" : string.Join(", ", dialer.GetAllEntryNames())));

@@ -394,7 +394,7 @@ public sealed partial class RasDialer
     /// <summary>
     /// This copies from the default phonebook, selected by null, into destinationPhonebook.
     /// </summary>
-    public bool ApplyEntryPropertiesFromDefaultBook(string destinationPhonebook, string entryName)
+    public bool SetDefaultBookDialParams(string destinationPhonebook, string entryName)
     {
         return ApplyEntryProperties(null, destinationPhonebook, entryName);
     }
