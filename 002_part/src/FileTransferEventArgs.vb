@@ -1,5 +1,6 @@
 ''' <summary>
 '''   Provides data for file transfer progress events.
+'''   The source path is the local one on upload and the remote one on download; the target path is the other.
 ''' </summary>
 Public NotInheritable Class FileTransferEventArgs
     Inherits EventArgs
@@ -10,17 +11,17 @@ Public NotInheritable Class FileTransferEventArgs
 
 #Region "   private members"
 
+    Private m_transferName As String
+    Private m_sourcePath As String
+    Private m_targetPath As String
     Private m_fileName As String
-    Private m_remotePath As String
-    Private m_localPath As String
-    Private m_message As String
     Private m_completed As Integer
     Private m_total As Integer
-    Private m_bytesTransferred As Long
+    Private m_fileSize As Long
     Private m_totalBytes As Long
-    Private m_speed As Long
-    Private m_elapsed As Long
-    Private m_session As FtpSession
+    Private m_fileTransferred As Long
+    Private m_totalTransferred As Long
+    Private m_transferType As FtpSession
     Private m_operation As ProgressPhase
 
 #End Region
@@ -32,21 +33,21 @@ Public NotInheritable Class FileTransferEventArgs
 
 #Region "   constructor"
 
-    Public Sub New(ByVal fileName As String, ByVal remotePath As String, ByVal localPath As String, ByVal message As String, _
+    Public Sub New(ByVal transferName As String, ByVal sourcePath As String, ByVal targetPath As String, ByVal fileName As String, _
                    ByVal completed As Integer, ByVal total As Integer, _
-                   ByVal bytesTransferred As Long, ByVal totalBytes As Long, ByVal speed As Long, ByVal elapsed As Long, _
-                   ByVal session As FtpSession, ByVal operation As ProgressPhase)
+                   ByVal fileSize As Long, ByVal totalBytes As Long, ByVal fileTransferred As Long, ByVal totalTransferred As Long, _
+                   ByVal transferType As FtpSession, ByVal operation As ProgressPhase)
+        m_transferName = transferName
+        m_sourcePath = sourcePath
+        m_targetPath = targetPath
         m_fileName = fileName
-        m_remotePath = remotePath
-        m_localPath = localPath
-        m_message = message
         m_completed = completed
         m_total = total
-        m_bytesTransferred = bytesTransferred
+        m_fileSize = fileSize
         m_totalBytes = totalBytes
-        m_speed = speed
-        m_elapsed = elapsed
-        m_session = session
+        m_fileTransferred = fileTransferred
+        m_totalTransferred = totalTransferred
+        m_transferType = transferType
         m_operation = operation
     End Sub
 
@@ -59,20 +60,20 @@ Public NotInheritable Class FileTransferEventArgs
 
 #Region "   properties"
 
+    Public Function GetTransferName() As String
+        Return (m_transferName)
+    End Function
+
+    Public Function GetSourcePath() As String
+        Return (m_sourcePath)
+    End Function
+
+    Public Function GetTargetPath() As String
+        Return (m_targetPath)
+    End Function
+
     Public Function GetFileName() As String
         Return (m_fileName)
-    End Function
-
-    Public Function GetRemotePath() As String
-        Return (m_remotePath)
-    End Function
-
-    Public Function GetLocalPath() As String
-        Return (m_localPath)
-    End Function
-
-    Public Function GetMessage() As String
-        Return (m_message)
     End Function
 
     Public Function GetCompleted() As Integer
@@ -83,24 +84,24 @@ Public NotInheritable Class FileTransferEventArgs
         Return (m_total)
     End Function
 
-    Public Function GetBytesTransferred() As Long
-        Return (m_bytesTransferred)
+    Public Function GetFileSize() As Long
+        Return (m_fileSize)
     End Function
 
     Public Function GetTotalBytes() As Long
         Return (m_totalBytes)
     End Function
 
-    Public Function GetSpeed() As Long
-        Return (m_speed)
+    Public Function GetFileTransferred() As Long
+        Return (m_fileTransferred)
     End Function
 
-    Public Function GetElapsed() As Long
-        Return (m_elapsed)
+    Public Function GetTotalTransferred() As Long
+        Return (m_totalTransferred)
     End Function
 
-    Public Function GetSession() As FtpSession
-        Return (m_session)
+    Public Function GetTransferType() As FtpSession
+        Return (m_transferType)
     End Function
 
     Public Function GetOperation() As ProgressPhase

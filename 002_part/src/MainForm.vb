@@ -1562,18 +1562,18 @@ Public NotInheritable Class MainForm
     ''' <remarks></remarks>
     Private Sub ftpCom_Progress(ByVal sender As Object, ByVal e As FileTransferEventArgs)
 
-        Dim transferredBytes As Long
+        Dim fileSize As Long
         Dim completedCount As Integer = e.GetCompleted() + 1
         Dim message As String
         Dim totalCount As Integer = e.GetTotal()
-        transferredBytes = e.GetBytesTransferred()
+        fileSize = e.GetFileSize()
 
         'Sizes over 2 GB are scaled down to fit the bar's Integer range.
         Dim scale As Long = e.GetTotalBytes() \ Integer.MaxValue + 1
         Me.toolStripProgress1.Maximum = CInt(e.GetTotalBytes() \ scale)
 
-        If e.GetElapsed() \ scale <= Me.toolStripProgress1.Maximum Then
-            Me.toolStripProgress1.Value = CInt(e.GetElapsed() \ scale)
+        If e.GetTotalTransferred() \ scale <= Me.toolStripProgress1.Maximum Then
+            Me.toolStripProgress1.Value = CInt(e.GetTotalTransferred() \ scale)
         End If
 
         message = String.Empty
@@ -1587,11 +1587,11 @@ Public NotInheritable Class MainForm
 
         If 1 < e.GetTotal() Then
             Dim z As Integer = totalCount.ToString().Length
-            message = message & e.GetFileName() & " - " & completedCount.ToString().PadLeft(z, "0"c) & "/" & totalCount.ToString() & " - "
+            message = message & e.GetTransferName() & " - " & completedCount.ToString().PadLeft(z, "0"c) & "/" & totalCount.ToString() & " - "
         End If
 
-        message = message & e.GetMessage() & " - "
-        message = message & Me.GetFileSizeString(transferredBytes)
+        message = message & e.GetFileName() & " - "
+        message = message & Me.GetFileSizeString(fileSize)
 
         Me.toolStripLblStatus.Text = message
         Me.StatusStrip1.Update()
