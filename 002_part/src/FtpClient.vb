@@ -43,15 +43,15 @@ Public NotInheritable Class FtpClient
     Private blnConnected As Boolean                'Status, ob mit Server verbunden
     Private m_keepAliveEnabled As Boolean = True   'KeepAlive Status
     Private m_keepAliveInterval As Integer = 10000 'KeepAliveInterval
-    Private AwaitingLogin As Boolean               'KeepAlive-Kommando fällig
+    Private KeepAliveDue As Boolean                'KeepAlive-Kommando fällig
     Private blnCanIssue As Boolean = True          'Kommando darf gesendet werden
     Private StopTransfer As Boolean                'Datentransfer abbrechen
     Private m_Status As GuardResult = GuardResult.Normal 'Status
     Private AwThread As Thread                     'Thread für KeepAlive
-    Private WorkerTranfer As Boolean               'KeepAlive-Thread läuft
+    Private KeepAliveRunning As Boolean            'KeepAlive-Thread läuft
     Private m_securityMode As AwSecurityMode = AwSecurityMode.None
     Private m_ftpsType As AwFtpsType = AwFtpsType.Explicit
-    Private sslPassive As Boolean                  'Datenkanal verschlüsseln
+    Private sslDataChannel As Boolean              'Datenkanal verschlüsseln
 
     Public Function GetHost() As String
         Return Host
@@ -154,11 +154,11 @@ Public NotInheritable Class FtpClient
     End Sub
 
     Public Function GetDataSecure() As Boolean
-        Return sslPassive
+        Return sslDataChannel
     End Function
 
     Public Sub SetDataSecure(ByVal Value As Boolean)
-        sslPassive = Value
+        sslDataChannel = Value
     End Sub
 
 #End Region
@@ -174,7 +174,7 @@ Public NotInheritable Class FtpClient
         If blnReturn Then
             AwThread = New Thread(AddressOf KeepAliveWork)
             AwThread.IsBackground = True
-            WorkerTranfer = True
+            KeepAliveRunning = True
             AwThread.Start()
         End If
         Return blnReturn
@@ -185,7 +185,7 @@ Public NotInheritable Class FtpClient
         Dim blnReturn As Boolean = CMD_Disconnect()
         SetStatus(GuardResult.Normal)
         If Not AwThread Is Nothing Then
-            WorkerTranfer = False
+            KeepAliveRunning = False
         End If
         Return blnReturn
     End Function
@@ -195,7 +195,7 @@ Public NotInheritable Class FtpClient
         Abort_Connection()
         SetStatus(GuardResult.Normal)
         If Not AwThread Is Nothing Then
-            WorkerTranfer = False
+            KeepAliveRunning = False
         End If
     End Sub
 
@@ -1472,7 +1472,7 @@ Public NotInheritable Class FtpClient
         If Me.m_securityMode <> AwSecurityMode.None Then
             Me.CMD_Send(StringResources.aaf(322693080), True)
             Me.CMD_Reply()
-            If sslPassive Then
+            If sslDataChannel Then
                 Me.CMD_Send(StringResources.aaf(322693101), True)
                 Me.CMD_Reply()
             Else
@@ -1634,7 +1634,7 @@ Public NotInheritable Class FtpClient
     Private Function dataStream(ByVal TCP As TcpClient) As Stream
         'Ausgabestream für den Datenkanal erzeugen
         Try
-            If Me.m_securityMode <> AwSecurityMode.None AndAlso Me.sslPassive Then
+            If Me.m_securityMode <> AwSecurityMode.None AndAlso Me.sslDataChannel Then
                 Dim authenticatedStream As SslStream =
                    New SslStream(TCP.GetStream(), False,
                     New RemoteCertificateValidationCallback(AddressOf ValidateServerCertificate), Nothing)
@@ -1673,8 +1673,8 @@ Public NotInheritable Class FtpClient
 
         If Me.strmPI Is Nothing Then Return False
 
-        If AwaitingLogin Then
-            AwaitingLogin = False
+        If KeepAliveDue Then
+            KeepAliveDue = False
             If Not CMD_Autlogin() Then Return False
         End If
 
@@ -1781,32 +1781,32 @@ Public NotInheritable Class FtpClient
 
     Private Sub KeepAliveWork()
         'Keep Alive Timer
-        Do While WorkerTranfer
+        Do While KeepAliveRunning
             If Me.m_keepAliveEnabled Then
                 If Me.m_Status = GuardResult.Normal Then
                     Dim tick As Long = Now.Ticks
                     Dim tock As Long
                     Dim timeout As Long
-                    Do While WorkerTranfer
+                    Do While KeepAliveRunning
                         Thread.Sleep(100)
                         tock = Now.Ticks
                         timeout = m_keepAliveInterval * TimeSpan.TicksPerMillisecond
                         If timeout < (tock - tick) Then Exit Do
                     Loop
                     If Me.m_Status = GuardResult.Normal Then
-                        AwaitingLogin = True
+                        KeepAliveDue = True
                     Else
-                        AwaitingLogin = False
+                        KeepAliveDue = False
                     End If
                 Else
-                    AwaitingLogin = False
+                    KeepAliveDue = False
                 End If
             Else
-                AwaitingLogin = False
+                KeepAliveDue = False
             End If
             Thread.Sleep(100)
         Loop
-        AwaitingLogin = False
+        KeepAliveDue = False
     End Sub
 
     Private Function CMD_Autlogin() As Boolean
