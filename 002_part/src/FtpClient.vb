@@ -319,7 +319,7 @@ Public NotInheritable Class FtpClient
 
         Dim intActnum As Integer
         Dim di As New DirectoryInfo(folderName)
-        Dim diStat As DirectorySize = FTPFolder_Status(di, includingSubDirectories)
+        Dim diStat As DirectorySize = LocalFolder_Status(di, includingSubDirectories)
         intActnum = 0
         Dim Response As TransferOutcome
         Dim Bytes As Long = 0
@@ -441,7 +441,7 @@ Public NotInheritable Class FtpClient
 
     Public Function ListDirectory(ByVal itmInQuestion As String, ByVal includeCurrent As Boolean, ByVal includeParent As Boolean, ByVal includeFolders As Boolean, ByVal includeFiles As Boolean) As FileEntry()
         SetStatus(GuardResult.Busy)
-        Dim itmReturn() As FileEntry = CMD_ItemExists(itmInQuestion, includeCurrent, includeParent, includeFolders, includeFiles)
+        Dim itmReturn() As FileEntry = CMD_ListDirectory(itmInQuestion, includeCurrent, includeParent, includeFolders, includeFiles)
         StopTransfer = False
         SetStatus(GuardResult.Normal)
         Return itmReturn
@@ -800,7 +800,7 @@ Public NotInheritable Class FtpClient
         Dim itmsFolders() As FileEntry, itmsFiles() As FileEntry
         Dim strResponse As String
         Dim blnReturn As Boolean = True
-        itmsFiles = Me.CMD_ItemExists(DirName, False, False, False, True)
+        itmsFiles = Me.CMD_ListDirectory(DirName, False, False, False, True)
         Dim blnResponse As Boolean
 
         For Each itm As FileEntry In itmsFiles
@@ -811,7 +811,7 @@ Public NotInheritable Class FtpClient
             If Not blnResponse Then blnReturn = False
         Next itm
 
-        itmsFolders = Me.CMD_ItemExists(DirName, False, False, True, False)
+        itmsFolders = Me.CMD_ListDirectory(DirName, False, False, True, False)
         For Each itm As FileEntry In itmsFolders
             Dim cursorstate As Cursor = Cursor.Current
             Application.DoEvents()
@@ -1138,7 +1138,7 @@ Public NotInheritable Class FtpClient
             End Try
         End If
 
-        itms = Me.CMD_ItemExists(remoteDirName, False, False, False, True)
+        itms = Me.CMD_ListDirectory(remoteDirName, False, False, False, True)
         Dim cursorstate As Cursor
         Dim strDisplayDirName As String
         Dim fi As TransferOutcome
@@ -1173,7 +1173,7 @@ Public NotInheritable Class FtpClient
         Next it
 
         If includingSubDirectories Then
-            itms = Me.CMD_ItemExists(remoteDirName, False, False, True, False)
+            itms = Me.CMD_ListDirectory(remoteDirName, False, False, True, False)
             For Each it As FileEntry In itms
                 cursorstate = Cursor.Current
                 Application.DoEvents()
@@ -1199,7 +1199,7 @@ Public NotInheritable Class FtpClient
         Dim itms() As FileEntry
         Dim strData As String = String.Empty
 
-        itms = Me.CMD_ItemExists(dir, True, False, False, True)
+        itms = Me.CMD_ListDirectory(dir, True, False, False, True)
         If itms.Length = 1 Then
             If numeric Then
                 strData = itms(0).PermissionNumber
@@ -1223,7 +1223,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function CMD_ItemExists(ByVal itmInQuestion As String, ByVal includeCurrent As Boolean, ByVal includeParent As Boolean, ByVal includeFolders As Boolean, ByVal includeFiles As Boolean) As FileEntry()
+    Private Function CMD_ListDirectory(ByVal itmInQuestion As String, ByVal includeCurrent As Boolean, ByVal includeParent As Boolean, ByVal includeFolders As Boolean, ByVal includeFiles As Boolean) As FileEntry()
         Dim i As Integer
         Dim blnAwD As Boolean
         Dim Itms_Check() As String
@@ -1316,7 +1316,7 @@ Public NotInheritable Class FtpClient
                                 Catch
                                 End Try
                                 .FileExtension = String.Empty
-                                .FileDateTime = Me.refDate(stcList(5), stcList(6), stcList(7))
+                                .FileDateTime = Me.GetUnixDate(stcList(5), stcList(6), stcList(7))
                                 .PermissionNumber = perm.GetNumericForm()
                                 .Permission = perm.GetTextForm()
                                 .Owner = stcList(2)
@@ -1335,7 +1335,7 @@ Public NotInheritable Class FtpClient
                             Catch
                             End Try
                             .FileExtension = Path.GetExtension(strItmName).TrimStart("."c)
-                            .FileDateTime = Me.refDate(stcList(5), stcList(6), stcList(7))
+                            .FileDateTime = Me.GetUnixDate(stcList(5), stcList(6), stcList(7))
                             .PermissionNumber = perm.GetNumericForm()
                             .Permission = perm.GetTextForm()
                             .Owner = stcList(2)
@@ -1403,7 +1403,7 @@ Public NotInheritable Class FtpClient
         itmF.FileCount = 0
         itmF.TotalBytes = 0
 
-        itms = CMD_ItemExists(itmFolder, False, False, True, True)
+        itms = CMD_ListDirectory(itmFolder, False, False, True, True)
         Dim itmFSub As DirectorySize
         For Each itm As FileEntry In itms
             Dim cursorstate As Cursor = Cursor.Current
@@ -1427,7 +1427,7 @@ Public NotInheritable Class FtpClient
     End Function
 
     Private Function CMD_ItemType(ByVal itmInQuestion As String) As PathKind
-        Dim itms() As FileEntry = CMD_ItemExists(itmInQuestion, True, False, True, True)
+        Dim itms() As FileEntry = CMD_ListDirectory(itmInQuestion, True, False, True, True)
         If itms.Length = 1 Then
             If itms(0).IsDirectory Then Return PathKind.Directory
             Return PathKind.File
@@ -1850,7 +1850,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function refDate(ByVal stcMonth As String, ByVal stcDay As String, ByVal stcYear As String) As DateTime
+    Private Function GetUnixDate(ByVal stcMonth As String, ByVal stcDay As String, ByVal stcYear As String) As DateTime
         Dim intDay As Integer, intHour As Integer, intMinute As Integer, intMonth As Integer
         Dim dtReturn As DateTime = DateTime.MinValue
 
@@ -1911,7 +1911,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function FTPFolder_Status(ByVal itm As DirectoryInfo, ByVal IncludingSubDirectories As Boolean) As DirectorySize
+    Private Function LocalFolder_Status(ByVal itm As DirectoryInfo, ByVal IncludingSubDirectories As Boolean) As DirectorySize
         Dim itmReturn As DirectorySize
 
         'Set default struct
@@ -1928,7 +1928,7 @@ Public NotInheritable Class FtpClient
 
             If IncludingSubDirectories Then
                 For Each di As DirectoryInfo In itm.GetDirectories
-                    fldStatus = FTPFolder_Status(di, True)
+                    fldStatus = LocalFolder_Status(di, True)
                     itmReturn.FileCount += fldStatus.FileCount
                     itmReturn.TotalBytes += fldStatus.TotalBytes
                 Next di
