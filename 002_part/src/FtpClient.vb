@@ -403,13 +403,13 @@ Public NotInheritable Class FtpClient
         Dim strFile As String
         Dim itmFolder As DirectorySize = CMD_Folder_Status(RemoteFolder, IncludingSubDirectories)
         Dim itmReturn As TransferOutcome
-        Dim larcActbytes As Long
+        Dim lngActbytes As Long
         Dim strAr() As String = RemoteFolder.Split("/"c)
         strFile = strAr(strAr.Length - 1)
 
         intActnum = 0
-        larcActbytes = 0
-        itmReturn = Download_Folder(strFile, RemoteFolder, LocalFolder, intActnum, itmFolder.FileCount, itmFolder.TotalBytes, larcActbytes, TransferMode, FileSize, IncludingSubDirectories)
+        lngActbytes = 0
+        itmReturn = Download_Folder(strFile, RemoteFolder, LocalFolder, intActnum, itmFolder.FileCount, itmFolder.TotalBytes, lngActbytes, TransferMode, FileSize, IncludingSubDirectories)
 
         StopTransfer = False
         SetStatus(GuardResult.Normal)
@@ -914,7 +914,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function CMD_Upload(ByVal strmData As Stream, ByVal itmName As String, ByVal localDirName As String, ByVal remoteDirName As String, ByVal displayDirName As String, ByVal actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByVal totalNumOfBytes As Long, ByVal currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerUpload As Boolean) As TransferOutcome
+    Private Function CMD_Upload(ByVal strmData As Stream, ByVal itmName As String, ByVal localDirName As String, ByVal remoteDirName As String, ByVal displayFileName As String, ByVal actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByVal totalNumOfBytes As Long, ByVal currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerUpload As Boolean) As TransferOutcome
         Dim bData() As Byte
         Dim dtsData As Stream
         Dim tcpData As TcpClient
@@ -951,7 +951,7 @@ Public NotInheritable Class FtpClient
             If workerUpload Then
                 handler = m_progress
                 If handler IsNot Nothing Then
-                    handler.Invoke(Me, New FileTransferEventArgs(itmName, localDirName, remoteDirName, displayDirName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Upload))
+                    handler.Invoke(Me, New FileTransferEventArgs(itmName, localDirName, remoteDirName, displayFileName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Upload))
                 End If
             End If
             Do
@@ -970,7 +970,7 @@ Public NotInheritable Class FtpClient
                 If workerUpload Then
                     handler = m_progress
                     If handler IsNot Nothing Then
-                        handler.Invoke(Me, New FileTransferEventArgs(itmName, localDirName, remoteDirName, displayDirName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Upload))
+                        handler.Invoke(Me, New FileTransferEventArgs(itmName, localDirName, remoteDirName, displayFileName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Upload))
                     End If
                 End If
                 If rcv <= 0 Then Exit Do
@@ -1004,7 +1004,7 @@ Public NotInheritable Class FtpClient
         Dim cursorstate As Cursor
         Dim strRemoteFile As String
         Dim fiInfo As FileInfo
-        Dim fi As TransferOutcome
+        Dim fileResponse As TransferOutcome
         Dim strLocalFile As String
         For Each strFile As String In Files
             cursorstate = Cursor.Current
@@ -1016,14 +1016,14 @@ Public NotInheritable Class FtpClient
             strRemoteFile = remoteDirName & StringResources.aaf(322692668) & fiInfo.Name
             Try
                 Using strmData As New FileStream(strLocalFile, FileMode.Open, FileAccess.Read)
-                    fi = Me.CMD_Upload(strmData, displayFolderName, strLocalFile, strRemoteFile, fiInfo.Name, actNum, numOfItems, fiInfo.Length, numOfBytes, currentNumOfBytes, transferMode, workerUpload)
+                    fileResponse = Me.CMD_Upload(strmData, displayFolderName, strLocalFile, strRemoteFile, fiInfo.Name, actNum, numOfItems, fiInfo.Length, numOfBytes, currentNumOfBytes, transferMode, workerUpload)
                     strmData.Close()
                 End Using
             Catch
-                fi = TransferOutcome.Failed
+                fileResponse = TransferOutcome.Failed
             End Try
-            If fi = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
-            If fi = TransferOutcome.Failed Then Response = TransferOutcome.Failed
+            If fileResponse = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
+            If fileResponse = TransferOutcome.Failed Then Response = TransferOutcome.Failed
             actNum += 1
             currentNumOfBytes += fiInfo.Length
         Next strFile
@@ -1049,7 +1049,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function CMD_Download(ByVal strmData As Stream, ByVal itmName As String, ByVal remoteDirName As String, ByVal localDirName As String, ByVal displayDirName As String, ByVal actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByVal totalNumOfBytes As Long, ByVal currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerDownload As Boolean) As TransferOutcome
+    Private Function CMD_Download(ByVal strmData As Stream, ByVal itmName As String, ByVal remoteDirName As String, ByVal localDirName As String, ByVal displayFileName As String, ByVal actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByVal totalNumOfBytes As Long, ByVal currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerDownload As Boolean) As TransferOutcome
         Dim bData() As Byte
         Dim dtsData As Stream
         Dim tcpData As TcpClient
@@ -1086,7 +1086,7 @@ Public NotInheritable Class FtpClient
             If workerDownload Then
                 handler = m_progress
                 If handler IsNot Nothing Then
-                    handler.Invoke(Me, New FileTransferEventArgs(itmName, remoteDirName, localDirName, displayDirName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Download))
+                    handler.Invoke(Me, New FileTransferEventArgs(itmName, remoteDirName, localDirName, displayFileName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Download))
                 End If
             End If
             Do
@@ -1105,7 +1105,7 @@ Public NotInheritable Class FtpClient
                 If workerDownload Then
                     handler = m_progress
                     If handler IsNot Nothing Then
-                        handler.Invoke(Me, New FileTransferEventArgs(itmName, remoteDirName, localDirName, displayDirName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Download))
+                        handler.Invoke(Me, New FileTransferEventArgs(itmName, remoteDirName, localDirName, displayFileName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Download))
                     End If
                 End If
                 If rcv <= 0 Then Exit Do
@@ -1126,7 +1126,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function Download_Folder(ByVal displayFolderName As String, ByVal remoteDirName As String, ByVal localDirName As String, ByRef actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByRef currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal sizeDateTime As Boolean, ByVal includingSubDirectories As Boolean) As TransferOutcome
+    Private Function Download_Folder(ByVal displayFolderName As String, ByVal remoteDirName As String, ByVal localDirName As String, ByRef actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByRef currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerDownload As Boolean, ByVal includingSubDirectories As Boolean) As TransferOutcome
         Dim itms() As FileEntry
         Dim Response As TransferOutcome = TransferOutcome.Success
 
@@ -1140,34 +1140,34 @@ Public NotInheritable Class FtpClient
 
         itms = Me.CMD_ListDirectory(remoteDirName, False, False, False, True)
         Dim cursorstate As Cursor
-        Dim strDisplayDirName As String
-        Dim fi As TransferOutcome
+        Dim strLocalFile As String
+        Dim fileResponse As TransferOutcome
         Dim strFilePath As String
         Dim itmResponse As TransferOutcome
         For Each it As FileEntry In itms
-            fi = TransferOutcome.Success
+            fileResponse = TransferOutcome.Success
             cursorstate = Cursor.Current
             Application.DoEvents()
             Cursor.Current = cursorstate
             If Me.StopTransfer Then Return TransferOutcome.Aborted
             strFilePath = remoteDirName & StringResources.aaf(322692668) & it.FileName
-            strDisplayDirName = localDirName & StringResources.aaf(322692775) & it.FileName
-            If Not IsInsideFolder(localDirName, strDisplayDirName) Then
+            strLocalFile = localDirName & StringResources.aaf(322692775) & it.FileName
+            If Not IsInsideFolder(localDirName, strLocalFile) Then
                 Response = TransferOutcome.Failed
                 actNum += 1
                 currentNumOfBytes += it.FileLength
                 Continue For
             End If
             Try
-                Using strmData As New FileStream(strDisplayDirName, FileMode.Create, FileAccess.Write)
-                    fi = Me.CMD_Download(strmData, displayFolderName, strFilePath, strDisplayDirName, it.FileName, actNum, numOfItems, it.FileLength, numOfBytes, currentNumOfBytes, transferMode, sizeDateTime)
+                Using strmData As New FileStream(strLocalFile, FileMode.Create, FileAccess.Write)
+                    fileResponse = Me.CMD_Download(strmData, displayFolderName, strFilePath, strLocalFile, it.FileName, actNum, numOfItems, it.FileLength, numOfBytes, currentNumOfBytes, transferMode, workerDownload)
                     strmData.Close()
                 End Using
             Catch
                 Response = TransferOutcome.Failed
             End Try
-            If fi = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
-            If fi = TransferOutcome.Failed Then Response = TransferOutcome.Failed
+            If fileResponse = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
+            If fileResponse = TransferOutcome.Failed Then Response = TransferOutcome.Failed
             actNum += 1
             currentNumOfBytes += it.FileLength
         Next it
@@ -1185,7 +1185,7 @@ Public NotInheritable Class FtpClient
                     Response = TransferOutcome.Failed
                     Continue For
                 End If
-                itmResponse = Download_Folder(displayFolderName, fldPath, fldDisplayPath, actNum, numOfItems, numOfBytes, currentNumOfBytes, transferMode, sizeDateTime, True)
+                itmResponse = Download_Folder(displayFolderName, fldPath, fldDisplayPath, actNum, numOfItems, numOfBytes, currentNumOfBytes, transferMode, workerDownload, True)
                 If itmResponse = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
                 If itmResponse = TransferOutcome.Failed Then Response = TransferOutcome.Failed
             Next it
@@ -1272,7 +1272,7 @@ Public NotInheritable Class FtpClient
         Dim regDirName As Regex, matDirName As Match
         Dim strPre As String
         Dim stcList() As String
-        Dim blnInternal As Boolean
+        Dim blnInclude As Boolean
         Dim perm As PermissionParser
         For Each strItmCheck As String In Itms_Check
 
@@ -1297,14 +1297,14 @@ Public NotInheritable Class FtpClient
                     If stcList(0).ToLower.StartsWith(StringResources.aaf(322691346)) Then
                         Select Case strItmName
                             Case StringResources.aaf(322692257)
-                                blnInternal = includeCurrent
+                                blnInclude = includeCurrent
                             Case StringResources.aaf(322691354)
-                                blnInternal = includeParent
+                                blnInclude = includeParent
                             Case Else
-                                blnInternal = includeFolders
+                                blnInclude = includeFolders
                         End Select
 
-                        If blnInternal Then
+                        If blnInclude Then
                             i += 1
                             perm = New PermissionParser(stcList(0).Substring(1))
                             itms(i - 1) = New FileEntry()
@@ -1346,14 +1346,14 @@ Public NotInheritable Class FtpClient
                 If stcList(2).ToLower = StringResources.aaf(322691371) Then
                     Select Case strItmName
                         Case StringResources.aaf(322692257)
-                            blnInternal = includeCurrent
+                            blnInclude = includeCurrent
                         Case StringResources.aaf(322691354)
-                            blnInternal = includeParent
+                            blnInclude = includeParent
                         Case Else
-                            blnInternal = includeFolders
+                            blnInclude = includeFolders
                     End Select
 
-                    If blnInternal Then
+                    If blnInclude Then
                         i += 1
                         itms(i - 1) = New FileEntry()
                         With itms(i - 1)
@@ -1553,7 +1553,7 @@ Public NotInheritable Class FtpClient
                 Application.DoEvents()
                 Cursor.Current = cursorstate
                 If lstDT.Pending() Then Exit Do
-                If MsgTimeOut * 10000L < DateTime.Now.Ticks - lngTime Then Exit Do
+                If MsgTimeOut * TimeSpan.TicksPerMillisecond < DateTime.Now.Ticks - lngTime Then Exit Do
             Loop
 
             If lstDT.Pending() Then
@@ -1728,7 +1728,7 @@ Public NotInheritable Class FtpClient
         Dim bData(Me.BufferLength_PI - 1) As Byte
         Dim cursorstate As Cursor
         Dim RCount As Integer
-        Dim s3 As String
+        Dim strCode As String
 
         Try
             Do
@@ -1746,13 +1746,13 @@ Public NotInheritable Class FtpClient
                 strdata &= Me.FtpEncoding.GetString(bData, 0, RCount)
 
                 If strdata.EndsWith(StringResources.aaf(322691459)) Then
-                    s3 = strdata.Substring(0, 3)
-                    If strdata.StartsWith(s3 & StringResources.aaf(322693014)) Then
+                    strCode = strdata.Substring(0, 3)
+                    If strdata.StartsWith(strCode & StringResources.aaf(322693014)) Then
                         'Single-line reply is complete.
                         Exit Do
-                    ElseIf strdata.StartsWith(s3 & StringResources.aaf(322691363)) Then
+                    ElseIf strdata.StartsWith(strCode & StringResources.aaf(322691363)) Then
                         'Multi-line reply: keep reading until its last line has arrived.
-                        If 0 < strdata.IndexOf(StringResources.aaf(322691459) & s3 & StringResources.aaf(322693014)) Then Exit Do
+                        If 0 < strdata.IndexOf(StringResources.aaf(322691459) & strCode & StringResources.aaf(322693014)) Then Exit Do
                     Else
                         'This response has nothing to do with the command sent
                         strdata = String.Empty
