@@ -45,7 +45,7 @@ Public NotInheritable Class FilePermissionsDialog
         Me.checkOtherW.Tag = 2                          'Write(2)
         Me.checkOtherX.Tag = 1                          'Execute(1)
 
-        Me.CalculateAttributeFromAttributeControls()
+        Me.ShowAttributeInAttributeControls()
     End Sub
 
     Private Sub PermissionCheckChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
@@ -62,7 +62,7 @@ Public NotInheritable Class FilePermissionsDialog
         ' them would recompute from boxes that are only partly updated.
         If Me._BypassCheckChanged = False Then
             Me.SetupFileAttributeFromAttributeControls()
-            Me.CalculateAttributeFromAttributeControls()
+            Me.ShowAttributeInAttributeControls()
         End If
 
     End Sub
@@ -78,13 +78,13 @@ Public NotInheritable Class FilePermissionsDialog
         ' Leaving the box applies whatever was typed, so a number typed without Enter is still
         ' taken.
         Me.ParsePermission(Me.textPermissionNumber.Text)
-        Me.CalculateAttributeFromAttributeControls()
+        Me.ShowAttributeInAttributeControls()
     End Sub
 
     Private Sub SetupAttributeControlByNumeric(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles textPermissionNumber.KeyDown
         If e.KeyCode = Windows.Forms.Keys.Enter Then
             Me.ParsePermission(Me.textPermissionNumber.Text)
-            Me.CalculateAttributeFromAttributeControls()
+            Me.ShowAttributeInAttributeControls()
         End If
     End Sub
 
@@ -96,7 +96,7 @@ Public NotInheritable Class FilePermissionsDialog
         End If
     End Sub
 
-    Private Sub CalculateAttributeFromAttributeControls()
+    Private Sub ShowAttributeInAttributeControls()
         Me._BypassCheckChanged = True
         Me.textPermissionNumber.Text = Me._Attribute
         Me.textCurrentPermission.Text = Me._Permission
