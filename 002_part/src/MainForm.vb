@@ -170,7 +170,7 @@ Public NotInheritable Class MainForm
         SettingsHolder.XmlStore.Save(SettingsHolder.Current)
 
         '-- Save window state.
-        Dim di As String()
+        Dim tempFiles As String()
         Dim windowStore As New WindowStateStore
         windowStore.SaveState(Me)
         windowStore.SaveLocation(Me)
@@ -189,9 +189,9 @@ Public NotInheritable Class MainForm
         Next
 
         '-- Delete temp files.
-        di = Directory.GetFiles(dummyFileDirectorPath)
+        tempFiles = Directory.GetFiles(dummyFileDirectorPath)
         Dim s As String
-        For Each s In di
+        For Each s In tempFiles
             Try
                 File.Delete(s)
             Catch
@@ -1586,8 +1586,8 @@ Public NotInheritable Class MainForm
         End Select
 
         If 1 < e.GetTotal() Then
-            Dim z As Integer = totalCount.ToString().Length
-            message = message & e.GetTransferName() & " - " & completedCount.ToString().PadLeft(z, "0"c) & "/" & totalCount.ToString() & " - "
+            Dim digits As Integer = totalCount.ToString().Length
+            message = message & e.GetTransferName() & " - " & completedCount.ToString().PadLeft(digits, "0"c) & "/" & totalCount.ToString() & " - "
         End If
 
         message = message & e.GetFileName() & " - "
