@@ -33,22 +33,22 @@ Public NotInheritable Class FileDialogs
     ''' <param name="initialFile">
     '''   Initial filename value.
     ''' </param>
-    ''' <param name="extension">
+    ''' <param name="filter">
     '''   File dialog filter.
     ''' </param>
     ''' <returns>
     '''   Filename that user selected.
     ''' </returns>
     ''' <remarks>
-    '''   If extension is empty, the default filter is used.
+    '''   If filter is empty, the default filter is used.
     ''' </remarks>
     ''' <example>
     '''   <code>Dim filename As String</code>
     '''   <code>filename = FileDialogs.OpenFile("open", "C:\Doc", "a.txt", "All Files(*.*)|*.*")</code>
     ''' </example>
     ''' <seealso cref="OpenFileDialog"></seealso>
-    Public Shared Function OpenFile(ByVal title As String, ByVal initialDir As String, ByVal initialFile As String, ByVal extension As String) As String
-        Return (FileDialogs.OpenFile(Nothing, title, initialDir, initialFile, extension))
+    Public Shared Function OpenFile(ByVal title As String, ByVal initialDir As String, ByVal initialFile As String, ByVal filter As String) As String
+        Return (FileDialogs.OpenFile(Nothing, title, initialDir, initialFile, filter))
     End Function
 
     ''' <summary>
@@ -66,13 +66,13 @@ Public NotInheritable Class FileDialogs
     ''' <param name="initialFile">
     '''   Initial filename value.
     ''' </param>
-    ''' <param name="extension">
+    ''' <param name="filter">
     '''   File dialog filter.
     ''' </param>
     ''' <returns>
     '''   Filename that user selected.
     ''' </returns>
-    Public Shared Function OpenFile(ByVal owner As IWin32Window, ByVal title As String, ByVal initialDir As String, ByVal initialFile As String, ByVal extension As String) As String
+    Public Shared Function OpenFile(ByVal owner As IWin32Window, ByVal title As String, ByVal initialDir As String, ByVal initialFile As String, ByVal filter As String) As String
         Dim dlg As OpenFileDialog
         Dim result As DialogResult
         Dim fileName As String = String.Empty
@@ -88,8 +88,8 @@ Public NotInheritable Class FileDialogs
         If initialFile <> String.Empty Then
             dlg.FileName = initialFile
         End If
-        If extension <> String.Empty Then
-            dlg.Filter = extension
+        If filter <> String.Empty Then
+            dlg.Filter = filter
         Else
             dlg.Filter = StringResources.GetString(322691272)
         End If
@@ -125,18 +125,18 @@ Public NotInheritable Class FileDialogs
     ''' <param name="initialDir">
     '''   Initial directory.
     ''' </param>
-    ''' <param name="extension">
+    ''' <param name="filter">
     '''   File dialog filter.
     ''' </param>
     ''' <returns>
     '''   Filenames that user selected, or Nothing.
     ''' </returns>
     ''' <remarks>
-    '''   If extension is empty, the default filter is used.
+    '''   If filter is empty, the default filter is used.
     ''' </remarks>
     ''' <seealso cref="OpenFileDialog"></seealso>
-    Public Shared Function OpenFiles(ByVal title As String, ByVal initialDir As String, ByVal extension As String) As String()
-        Return (FileDialogs.OpenFiles(Nothing, title, initialDir, extension))
+    Public Shared Function OpenFiles(ByVal title As String, ByVal initialDir As String, ByVal filter As String) As String()
+        Return (FileDialogs.OpenFiles(Nothing, title, initialDir, filter))
     End Function
 
     ''' <summary>
@@ -151,13 +151,13 @@ Public NotInheritable Class FileDialogs
     ''' <param name="initialDir">
     '''   Initial directory.
     ''' </param>
-    ''' <param name="extension">
+    ''' <param name="filter">
     '''   File dialog filter.
     ''' </param>
     ''' <returns>
     '''   Filenames that user selected, or Nothing.
     ''' </returns>
-    Public Shared Function OpenFiles(ByVal owner As IWin32Window, ByVal title As String, ByVal initialDir As String, ByVal extension As String) As String()
+    Public Shared Function OpenFiles(ByVal owner As IWin32Window, ByVal title As String, ByVal initialDir As String, ByVal filter As String) As String()
         Dim dlg As OpenFileDialog
         Dim fileNames As String() = Nothing
 
@@ -169,8 +169,8 @@ Public NotInheritable Class FileDialogs
         If initialDir <> String.Empty Then
             dlg.InitialDirectory = initialDir
         End If
-        If extension <> String.Empty Then
-            dlg.Filter = extension
+        If filter <> String.Empty Then
+            dlg.Filter = filter
         Else
             dlg.Filter = StringResources.GetString(322691272)
         End If
@@ -216,23 +216,23 @@ Public NotInheritable Class FileDialogs
     ''' <param name="initialFile">
     '''   Initial filename value.
     ''' </param>
-    ''' <param name="extension">
+    ''' <param name="filter">
     '''   File dialog filter.
     ''' </param>
     ''' <returns>
     '''   Filename that user selected.
     ''' </returns>
     ''' <remarks>
-    '''   If extension is empty, the default filter is used.
+    '''   If filter is empty, the default filter is used.
     ''' </remarks>
     ''' <example>
     '''   <code>Dim filename As String</code>
     '''   <code>filename = FileDialogs.SaveFile("save", "C:\Doc", "a.txt", "All Files(*.*)|*.*")</code>
     ''' </example>
     ''' <seealso cref="SaveFileDialog"></seealso>
-    Public Shared Function SaveFile(ByVal title As String, ByVal initialDir As String, ByVal initialFile As String, ByVal extension As String) As String
+    Public Shared Function SaveFile(ByVal title As String, ByVal initialDir As String, ByVal initialFile As String, ByVal filter As String) As String
         ' show dialog box
-        Return (FileDialogs.SaveFile(Nothing, title, initialDir, initialFile, extension))
+        Return (FileDialogs.SaveFile(Nothing, title, initialDir, initialFile, filter))
     End Function
 
     ''' <summary>
@@ -250,13 +250,13 @@ Public NotInheritable Class FileDialogs
     ''' <param name="initialFile">
     '''   Initial filename value.
     ''' </param>
-    ''' <param name="extension">
+    ''' <param name="filter">
     '''   File dialog filter.
     ''' </param>
     ''' <returns>
     '''   Filename that user selected.
     ''' </returns>
-    Public Shared Function SaveFile(ByVal owner As IWin32Window, ByVal title As String, ByVal initialDir As String, ByVal initialFile As String, ByVal extension As String) As String
+    Public Shared Function SaveFile(ByVal owner As IWin32Window, ByVal title As String, ByVal initialDir As String, ByVal initialFile As String, ByVal filter As String) As String
         Dim dlg As SaveFileDialog
         Dim result As DialogResult
         Dim fileName As String = String.Empty
@@ -272,8 +272,8 @@ Public NotInheritable Class FileDialogs
         If initialFile <> String.Empty Then
             dlg.FileName = initialFile
         End If
-        If extension <> String.Empty Then
-            dlg.Filter = extension
+        If filter <> String.Empty Then
+            dlg.Filter = filter
         Else
             dlg.Filter = StringResources.GetString(322691272)
         End If
