@@ -205,9 +205,7 @@ Public NotInheritable Class PermissionParser
         End If
 
         ' covert to octal number
-        Dim rt As String = total.ToString("000")
-
-        Return (rt)
+        Return (total.ToString("000"))
     End Function
 
 #End Region
