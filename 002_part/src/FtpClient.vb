@@ -331,7 +331,7 @@ Public NotInheritable Class FtpClient
         Return Response
     End Function
 
-    Public Function DownloadBytes(ByVal RemoteFile As String, ByRef Bytes() As Byte, ByVal TransferMode As AwTransferMode, ByVal FileSize As Boolean) As TransferOutcome
+    Public Function DownloadBytes(ByVal RemoteFile As String, ByRef Bytes() As Byte, ByVal TransferMode As AwTransferMode, ByVal reportProgress As Boolean) As TransferOutcome
         Dim intReturn As TransferOutcome = TransferOutcome.Failed
 
         SetStatus(GuardResult.Busy)
@@ -340,7 +340,7 @@ Public NotInheritable Class FtpClient
 
         Try
             Using msData As New MemoryStream
-                If FileSize Then
+                If reportProgress Then
                     Dim itm As DirectorySize = CMD_Folder_Status(RemoteFile, False)
                     intReturn = CMD_Download(msData, strFile, RemoteFile, String.Empty, strFile, 0, 1, itm.TotalBytes, itm.TotalBytes, 0, TransferMode, True)
                 Else
@@ -358,7 +358,7 @@ Public NotInheritable Class FtpClient
         Return intReturn
     End Function
 
-    Public Function DownloadFile(ByVal RemoteFile As String, ByVal LocalFile As String, ByVal TransferMode As AwTransferMode, ByVal FileSize As Boolean) As TransferOutcome
+    Public Function DownloadFile(ByVal RemoteFile As String, ByVal LocalFile As String, ByVal TransferMode As AwTransferMode, ByVal reportProgress As Boolean) As TransferOutcome
         Dim intReturn As TransferOutcome = TransferOutcome.Failed
 
         SetStatus(GuardResult.Busy)
@@ -376,7 +376,7 @@ Public NotInheritable Class FtpClient
 
         Try
             Using fo As New FileStream(LocalFile, FileMode.Create, FileAccess.Write)
-                If FileSize Then
+                If reportProgress Then
                     Dim itm As DirectorySize = CMD_Folder_Status(RemoteFile, False)
                     intReturn = CMD_Download(fo, strFile, RemoteFile, LocalFile, strFile, 0, 1, itm.TotalBytes, itm.TotalBytes, 0, TransferMode, True)
                 Else
@@ -392,7 +392,7 @@ Public NotInheritable Class FtpClient
         Return intReturn
     End Function
 
-    Public Function DownloadDirectory(ByVal RemoteFolder As String, ByVal LocalFolder As String, ByVal TransferMode As AwTransferMode, ByVal FileSize As Boolean, ByVal IncludingSubDirectories As Boolean) As TransferOutcome
+    Public Function DownloadDirectory(ByVal RemoteFolder As String, ByVal LocalFolder As String, ByVal TransferMode As AwTransferMode, ByVal reportProgress As Boolean, ByVal IncludingSubDirectories As Boolean) As TransferOutcome
         SetStatus(GuardResult.Busy)
         If File.Exists(LocalFolder) Then
             SetStatus(GuardResult.Normal)
@@ -409,7 +409,7 @@ Public NotInheritable Class FtpClient
 
         intActnum = 0
         lngActbytes = 0
-        itmReturn = Download_Folder(strFile, RemoteFolder, LocalFolder, intActnum, itmFolder.FileCount, itmFolder.TotalBytes, lngActbytes, TransferMode, FileSize, IncludingSubDirectories)
+        itmReturn = Download_Folder(strFile, RemoteFolder, LocalFolder, intActnum, itmFolder.FileCount, itmFolder.TotalBytes, lngActbytes, TransferMode, reportProgress, IncludingSubDirectories)
 
         StopTransfer = False
         SetStatus(GuardResult.Normal)
@@ -420,9 +420,9 @@ Public NotInheritable Class FtpClient
         StopTransfer = True
     End Sub
 
-    Public Function GetEntryValue(ByVal itmInQuestion As String, ByVal numeric As Boolean) As String
+    Public Function GetFilePermissions(ByVal itmInQuestion As String, ByVal numeric As Boolean) As String
         SetStatus(GuardResult.Busy)
-        Dim strReturn As String = CMD_EntryValue(itmInQuestion, numeric)
+        Dim strReturn As String = CMD_FilePermissions(itmInQuestion, numeric)
         SetStatus(GuardResult.Normal)
         Return strReturn
     End Function
@@ -1195,7 +1195,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function CMD_EntryValue(ByVal dir As String, ByVal numeric As Boolean) As String
+    Private Function CMD_FilePermissions(ByVal dir As String, ByVal numeric As Boolean) As String
         Dim itms() As FileEntry
         Dim strData As String = String.Empty
 
