@@ -34,7 +34,7 @@ Partial Class MainForm
     Private toolStripBtnDownload As ToolStripButton
     Private WithEvents buttonUpL As Button
     Private WithEvents buttonUpH As Button
-    Private WithEvents menuCommandSyetem As ToolStripMenuItem
+    Private WithEvents menuCommandSystem As ToolStripMenuItem
     Private WithEvents buttonBrowseL As Button
     Private WithEvents menuHostSetup As ToolStripMenuItem
     Private Sep14 As ToolStripSeparator
@@ -119,7 +119,7 @@ Partial Class MainForm
         Me.Sep4 = New System.Windows.Forms.ToolStripSeparator()
         Me.menuCommandAbort = New System.Windows.Forms.ToolStripMenuItem()
         Me.Sep8 = New System.Windows.Forms.ToolStripSeparator()
-        Me.menuCommandSyetem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.menuCommandSystem = New System.Windows.Forms.ToolStripMenuItem()
         Me.menuTools = New System.Windows.Forms.ToolStripMenuItem()
         Me.menuToolPermissionNumber = New System.Windows.Forms.ToolStripMenuItem()
         Me.menuToolColumn = New System.Windows.Forms.ToolStripMenuItem()
@@ -254,7 +254,7 @@ Partial Class MainForm
         '
         'menuCommand
         '
-        Me.menuCommand.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.menuCommandOpen, Me.menuCommandUp, Me.Sep9, Me.menuCommandUpload, Me.menuCommandDownload, Me.Sep12, Me.menuCommandDirectoryNew, Me.menuCommandFileNew, Me.menuCommandDelete, Me.menuCommandRename, Me.menuCommandPermission, Me.menuCommandSize, Me.Sep4, Me.menuCommandAbort, Me.Sep8, Me.menuCommandSyetem})
+        Me.menuCommand.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.menuCommandOpen, Me.menuCommandUp, Me.Sep9, Me.menuCommandUpload, Me.menuCommandDownload, Me.Sep12, Me.menuCommandDirectoryNew, Me.menuCommandFileNew, Me.menuCommandDelete, Me.menuCommandRename, Me.menuCommandPermission, Me.menuCommandSize, Me.Sep4, Me.menuCommandAbort, Me.Sep8, Me.menuCommandSystem})
         Me.menuCommand.Name = "menuCommand"
         Me.menuCommand.Size = New System.Drawing.Size(86, 22)
         Me.menuCommand.Text = "コマンド(&C)"
@@ -345,11 +345,11 @@ Partial Class MainForm
         Me.Sep8.Name = "Sep8"
         Me.Sep8.Size = New System.Drawing.Size(223, 6)
         '
-        'menuCommandSyetem
+        'menuCommandSystem
         '
-        Me.menuCommandSyetem.Name = "menuCommandSyetem"
-        Me.menuCommandSyetem.Size = New System.Drawing.Size(226, 22)
-        Me.menuCommandSyetem.Text = "システム情報(&Y)"
+        Me.menuCommandSystem.Name = "menuCommandSystem"
+        Me.menuCommandSystem.Size = New System.Drawing.Size(226, 22)
+        Me.menuCommandSystem.Text = "システム情報(&Y)"
         '
         'menuTools
         '

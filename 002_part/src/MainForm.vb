@@ -1162,7 +1162,7 @@ Public NotInheritable Class MainForm
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub menuCommandSyetem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuCommandSyetem.Click
+    Private Sub menuCommandSystem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuCommandSystem.Click
 
         If Not ftpCom.GetIsConnected() Then Exit Sub
 
@@ -1925,7 +1925,7 @@ Public NotInheritable Class MainForm
             Me.menuCommandRename.Enabled = (hasSelectedL Or hasSelectedH) And isReady
             Me.menuCommandPermission.Enabled = isServerFocused And hasSelectedH And isReady
             Me.menuCommandSize.Enabled = (hasSelectedL Or hasSelectedH) And isReady
-            Me.menuCommandSyetem.Enabled = isReady
+            Me.menuCommandSystem.Enabled = isReady
 
             Me.menuToolPermissionNumber.Enabled = isReady
             Me.menuToolColumn.Enabled = isReady
@@ -1956,7 +1956,7 @@ Public NotInheritable Class MainForm
             Me.menuCommandRename.Enabled = isLocalFocused And hasSelectedL
             Me.menuCommandPermission.Enabled = False
             Me.menuCommandSize.Enabled = isLocalFocused And hasSelectedL
-            Me.menuCommandSyetem.Enabled = False
+            Me.menuCommandSystem.Enabled = False
 
             Me.menuToolPermissionNumber.Enabled = True
             Me.menuToolColumn.Enabled = True
