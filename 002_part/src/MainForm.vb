@@ -1150,7 +1150,7 @@ Public NotInheritable Class MainForm
             Me.textLog.AppendText("転送は中止されました。" & vbCrLf)
         Else
             Dim message As String
-            message = "ファイル数：" & fileCount.ToString("#,0") & "  合計サイズ：" & Me.GetFileSizeString(totalBytes) & Chr(13)
+            message = "ファイル数：" & fileCount.ToString("#,0") & "  合計サイズ：" & Me.GetFileSizeString(totalBytes) & vbCr
             MessageBox.Show(message, "Notice", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
@@ -1172,7 +1172,7 @@ Public NotInheritable Class MainForm
         If sysMessage = String.Empty Then
             Me.textLog.AppendText("転送エラーが発生しました。" & vbCrLf)
         Else
-            Dim message As String = "サーバ情報：" & sysMessage & Chr(13)
+            Dim message As String = "サーバ情報：" & sysMessage & vbCr
             MessageBox.Show(message)
         End If
 
@@ -1348,14 +1348,14 @@ Public NotInheritable Class MainForm
         Dim splash As AboutDialog
         Dim s As String = String.Empty
         s = s & "Version " & AppInfo.Edition
-        s = s & Chr(13)
+        s = s & vbCr
         s = s & "Asterworld 用のコマンドレット、" & AppInfo.Version
-        s = s & Chr(13)
-        s = s & Chr(13)
+        s = s & vbCr
+        s = s & vbCr
         s = s & "DsaPixFTPはMITライセンス下に提供されます。"
-        s = s & Chr(13)
+        s = s & vbCr
         s = s & "ライセンスの詳細はReadme.htmlをご覧ください。"
-        s = s & Chr(13)
+        s = s & vbCr
         s = s & AppInfo.Copyright
         splash = New AboutDialog()
         splash.SetTitle(AppInfo.Title)
@@ -2031,8 +2031,8 @@ Public NotInheritable Class MainForm
     ''' <remarks></remarks>
     Private Sub ConfirmLastLineExistence()
 
-        If ftpCom.GetIsConnected() AndAlso Not Me.textLog.Text.EndsWith(Chr(13)) Then
-            Me.textLog.AppendText(Chr(13))
+        If ftpCom.GetIsConnected() AndAlso Not Me.textLog.Text.EndsWith(vbCr) Then
+            Me.textLog.AppendText(vbCr)
         End If
 
     End Sub
