@@ -43,15 +43,15 @@ Public NotInheritable Class FtpClient
     Private blnConnected As Boolean                'Status, ob mit Server verbunden
     Private m_keepAliveEnabled As Boolean = True   'KeepAlive Status
     Private m_keepAliveInterval As Integer = 10000 'KeepAliveInterval
-    Private AwaitingLogin As Boolean               'KeepAlive-Kommando fällig
+    Private KeepAliveDue As Boolean                'KeepAlive-Kommando fällig
     Private blnCanIssue As Boolean = True          'Kommando darf gesendet werden
     Private StopTransfer As Boolean                'Datentransfer abbrechen
     Private m_Status As GuardResult = GuardResult.Normal 'Status
     Private AwThread As Thread                     'Thread für KeepAlive
-    Private WorkerTranfer As Boolean               'KeepAlive-Thread läuft
+    Private KeepAliveRunning As Boolean            'KeepAlive-Thread läuft
     Private m_securityMode As AwSecurityMode = AwSecurityMode.None
     Private m_ftpsType As AwFtpsType = AwFtpsType.Explicit
-    Private sslPassive As Boolean                  'Datenkanal verschlüsseln
+    Private sslDataChannel As Boolean              'Datenkanal verschlüsseln
 
     Public Function GetHost() As String
         Return Host
@@ -154,11 +154,11 @@ Public NotInheritable Class FtpClient
     End Sub
 
     Public Function GetDataSecure() As Boolean
-        Return sslPassive
+        Return sslDataChannel
     End Function
 
     Public Sub SetDataSecure(ByVal Value As Boolean)
-        sslPassive = Value
+        sslDataChannel = Value
     End Sub
 
 #End Region
@@ -174,7 +174,7 @@ Public NotInheritable Class FtpClient
         If blnReturn Then
             AwThread = New Thread(AddressOf KeepAliveWork)
             AwThread.IsBackground = True
-            WorkerTranfer = True
+            KeepAliveRunning = True
             AwThread.Start()
         End If
         Return blnReturn
@@ -185,7 +185,7 @@ Public NotInheritable Class FtpClient
         Dim blnReturn As Boolean = CMD_Disconnect()
         SetStatus(GuardResult.Normal)
         If Not AwThread Is Nothing Then
-            WorkerTranfer = False
+            KeepAliveRunning = False
         End If
         Return blnReturn
     End Function
@@ -195,7 +195,7 @@ Public NotInheritable Class FtpClient
         Abort_Connection()
         SetStatus(GuardResult.Normal)
         If Not AwThread Is Nothing Then
-            WorkerTranfer = False
+            KeepAliveRunning = False
         End If
     End Sub
 
@@ -319,7 +319,7 @@ Public NotInheritable Class FtpClient
 
         Dim intActnum As Integer
         Dim di As New DirectoryInfo(folderName)
-        Dim diStat As DirectorySize = FTPFolder_Status(di, includingSubDirectories)
+        Dim diStat As DirectorySize = LocalFolder_Status(di, includingSubDirectories)
         intActnum = 0
         Dim Response As TransferOutcome
         Dim Bytes As Long = 0
@@ -331,7 +331,7 @@ Public NotInheritable Class FtpClient
         Return Response
     End Function
 
-    Public Function DownloadBytes(ByVal RemoteFile As String, ByRef Bytes() As Byte, ByVal TransferMode As AwTransferMode, ByVal FileSize As Boolean) As TransferOutcome
+    Public Function DownloadBytes(ByVal RemoteFile As String, ByRef Bytes() As Byte, ByVal TransferMode As AwTransferMode, ByVal reportProgress As Boolean) As TransferOutcome
         Dim intReturn As TransferOutcome = TransferOutcome.Failed
 
         SetStatus(GuardResult.Busy)
@@ -340,7 +340,7 @@ Public NotInheritable Class FtpClient
 
         Try
             Using msData As New MemoryStream
-                If FileSize Then
+                If reportProgress Then
                     Dim itm As DirectorySize = CMD_Folder_Status(RemoteFile, False)
                     intReturn = CMD_Download(msData, strFile, RemoteFile, String.Empty, strFile, 0, 1, itm.TotalBytes, itm.TotalBytes, 0, TransferMode, True)
                 Else
@@ -358,7 +358,7 @@ Public NotInheritable Class FtpClient
         Return intReturn
     End Function
 
-    Public Function DownloadFile(ByVal RemoteFile As String, ByVal LocalFile As String, ByVal TransferMode As AwTransferMode, ByVal FileSize As Boolean) As TransferOutcome
+    Public Function DownloadFile(ByVal RemoteFile As String, ByVal LocalFile As String, ByVal TransferMode As AwTransferMode, ByVal reportProgress As Boolean) As TransferOutcome
         Dim intReturn As TransferOutcome = TransferOutcome.Failed
 
         SetStatus(GuardResult.Busy)
@@ -376,7 +376,7 @@ Public NotInheritable Class FtpClient
 
         Try
             Using fo As New FileStream(LocalFile, FileMode.Create, FileAccess.Write)
-                If FileSize Then
+                If reportProgress Then
                     Dim itm As DirectorySize = CMD_Folder_Status(RemoteFile, False)
                     intReturn = CMD_Download(fo, strFile, RemoteFile, LocalFile, strFile, 0, 1, itm.TotalBytes, itm.TotalBytes, 0, TransferMode, True)
                 Else
@@ -392,7 +392,7 @@ Public NotInheritable Class FtpClient
         Return intReturn
     End Function
 
-    Public Function DownloadDirectory(ByVal RemoteFolder As String, ByVal LocalFolder As String, ByVal TransferMode As AwTransferMode, ByVal FileSize As Boolean, ByVal IncludingSubDirectories As Boolean) As TransferOutcome
+    Public Function DownloadDirectory(ByVal RemoteFolder As String, ByVal LocalFolder As String, ByVal TransferMode As AwTransferMode, ByVal reportProgress As Boolean, ByVal IncludingSubDirectories As Boolean) As TransferOutcome
         SetStatus(GuardResult.Busy)
         If File.Exists(LocalFolder) Then
             SetStatus(GuardResult.Normal)
@@ -403,13 +403,13 @@ Public NotInheritable Class FtpClient
         Dim strFile As String
         Dim itmFolder As DirectorySize = CMD_Folder_Status(RemoteFolder, IncludingSubDirectories)
         Dim itmReturn As TransferOutcome
-        Dim larcActbytes As Long
+        Dim lngActbytes As Long
         Dim strAr() As String = RemoteFolder.Split("/"c)
         strFile = strAr(strAr.Length - 1)
 
         intActnum = 0
-        larcActbytes = 0
-        itmReturn = Download_Folder(strFile, RemoteFolder, LocalFolder, intActnum, itmFolder.FileCount, itmFolder.TotalBytes, larcActbytes, TransferMode, FileSize, IncludingSubDirectories)
+        lngActbytes = 0
+        itmReturn = Download_Folder(strFile, RemoteFolder, LocalFolder, intActnum, itmFolder.FileCount, itmFolder.TotalBytes, lngActbytes, TransferMode, reportProgress, IncludingSubDirectories)
 
         StopTransfer = False
         SetStatus(GuardResult.Normal)
@@ -420,9 +420,9 @@ Public NotInheritable Class FtpClient
         StopTransfer = True
     End Sub
 
-    Public Function GetEntryValue(ByVal itmInQuestion As String, ByVal numeric As Boolean) As String
+    Public Function GetFilePermissions(ByVal itmInQuestion As String, ByVal numeric As Boolean) As String
         SetStatus(GuardResult.Busy)
-        Dim strReturn As String = CMD_EntryValue(itmInQuestion, numeric)
+        Dim strReturn As String = CMD_FilePermissions(itmInQuestion, numeric)
         SetStatus(GuardResult.Normal)
         Return strReturn
     End Function
@@ -441,7 +441,7 @@ Public NotInheritable Class FtpClient
 
     Public Function ListDirectory(ByVal itmInQuestion As String, ByVal includeCurrent As Boolean, ByVal includeParent As Boolean, ByVal includeFolders As Boolean, ByVal includeFiles As Boolean) As FileEntry()
         SetStatus(GuardResult.Busy)
-        Dim itmReturn() As FileEntry = CMD_ItemExists(itmInQuestion, includeCurrent, includeParent, includeFolders, includeFiles)
+        Dim itmReturn() As FileEntry = CMD_ListDirectory(itmInQuestion, includeCurrent, includeParent, includeFolders, includeFiles)
         StopTransfer = False
         SetStatus(GuardResult.Normal)
         Return itmReturn
@@ -800,7 +800,7 @@ Public NotInheritable Class FtpClient
         Dim itmsFolders() As FileEntry, itmsFiles() As FileEntry
         Dim strResponse As String
         Dim blnReturn As Boolean = True
-        itmsFiles = Me.CMD_ItemExists(DirName, False, False, False, True)
+        itmsFiles = Me.CMD_ListDirectory(DirName, False, False, False, True)
         Dim blnResponse As Boolean
 
         For Each itm As FileEntry In itmsFiles
@@ -811,7 +811,7 @@ Public NotInheritable Class FtpClient
             If Not blnResponse Then blnReturn = False
         Next itm
 
-        itmsFolders = Me.CMD_ItemExists(DirName, False, False, True, False)
+        itmsFolders = Me.CMD_ListDirectory(DirName, False, False, True, False)
         For Each itm As FileEntry In itmsFolders
             Dim cursorstate As Cursor = Cursor.Current
             Application.DoEvents()
@@ -914,7 +914,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function CMD_Upload(ByVal strmData As Stream, ByVal itmName As String, ByVal localDirName As String, ByVal remoteDirName As String, ByVal displayDirName As String, ByVal actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByVal totalNumOfBytes As Long, ByVal currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerUpload As Boolean) As TransferOutcome
+    Private Function CMD_Upload(ByVal strmData As Stream, ByVal itmName As String, ByVal localDirName As String, ByVal remoteDirName As String, ByVal displayFileName As String, ByVal actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByVal totalNumOfBytes As Long, ByVal currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerUpload As Boolean) As TransferOutcome
         Dim bData() As Byte
         Dim dtsData As Stream
         Dim tcpData As TcpClient
@@ -951,7 +951,7 @@ Public NotInheritable Class FtpClient
             If workerUpload Then
                 handler = m_progress
                 If handler IsNot Nothing Then
-                    handler.Invoke(Me, New FileTransferEventArgs(itmName, localDirName, remoteDirName, displayDirName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Upload))
+                    handler.Invoke(Me, New FileTransferEventArgs(itmName, localDirName, remoteDirName, displayFileName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Upload))
                 End If
             End If
             Do
@@ -970,7 +970,7 @@ Public NotInheritable Class FtpClient
                 If workerUpload Then
                     handler = m_progress
                     If handler IsNot Nothing Then
-                        handler.Invoke(Me, New FileTransferEventArgs(itmName, localDirName, remoteDirName, displayDirName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Upload))
+                        handler.Invoke(Me, New FileTransferEventArgs(itmName, localDirName, remoteDirName, displayFileName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Upload))
                     End If
                 End If
                 If rcv <= 0 Then Exit Do
@@ -1004,7 +1004,7 @@ Public NotInheritable Class FtpClient
         Dim cursorstate As Cursor
         Dim strRemoteFile As String
         Dim fiInfo As FileInfo
-        Dim fi As TransferOutcome
+        Dim fileResponse As TransferOutcome
         Dim strLocalFile As String
         For Each strFile As String In Files
             cursorstate = Cursor.Current
@@ -1016,14 +1016,14 @@ Public NotInheritable Class FtpClient
             strRemoteFile = remoteDirName & StringResources.aaf(322692668) & fiInfo.Name
             Try
                 Using strmData As New FileStream(strLocalFile, FileMode.Open, FileAccess.Read)
-                    fi = Me.CMD_Upload(strmData, displayFolderName, strLocalFile, strRemoteFile, fiInfo.Name, actNum, numOfItems, fiInfo.Length, numOfBytes, currentNumOfBytes, transferMode, workerUpload)
+                    fileResponse = Me.CMD_Upload(strmData, displayFolderName, strLocalFile, strRemoteFile, fiInfo.Name, actNum, numOfItems, fiInfo.Length, numOfBytes, currentNumOfBytes, transferMode, workerUpload)
                     strmData.Close()
                 End Using
             Catch
-                fi = TransferOutcome.Failed
+                fileResponse = TransferOutcome.Failed
             End Try
-            If fi = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
-            If fi = TransferOutcome.Failed Then Response = TransferOutcome.Failed
+            If fileResponse = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
+            If fileResponse = TransferOutcome.Failed Then Response = TransferOutcome.Failed
             actNum += 1
             currentNumOfBytes += fiInfo.Length
         Next strFile
@@ -1049,7 +1049,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function CMD_Download(ByVal strmData As Stream, ByVal itmName As String, ByVal remoteDirName As String, ByVal localDirName As String, ByVal displayDirName As String, ByVal actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByVal totalNumOfBytes As Long, ByVal currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerDownload As Boolean) As TransferOutcome
+    Private Function CMD_Download(ByVal strmData As Stream, ByVal itmName As String, ByVal remoteDirName As String, ByVal localDirName As String, ByVal displayFileName As String, ByVal actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByVal totalNumOfBytes As Long, ByVal currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerDownload As Boolean) As TransferOutcome
         Dim bData() As Byte
         Dim dtsData As Stream
         Dim tcpData As TcpClient
@@ -1086,7 +1086,7 @@ Public NotInheritable Class FtpClient
             If workerDownload Then
                 handler = m_progress
                 If handler IsNot Nothing Then
-                    handler.Invoke(Me, New FileTransferEventArgs(itmName, remoteDirName, localDirName, displayDirName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Download))
+                    handler.Invoke(Me, New FileTransferEventArgs(itmName, remoteDirName, localDirName, displayFileName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Download))
                 End If
             End If
             Do
@@ -1105,7 +1105,7 @@ Public NotInheritable Class FtpClient
                 If workerDownload Then
                     handler = m_progress
                     If handler IsNot Nothing Then
-                        handler.Invoke(Me, New FileTransferEventArgs(itmName, remoteDirName, localDirName, displayDirName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Download))
+                        handler.Invoke(Me, New FileTransferEventArgs(itmName, remoteDirName, localDirName, displayFileName, actNum, numOfItems, numOfBytes, totalNumOfBytes, nobt, currentNumOfBytes, TM, ProgressPhase.Download))
                     End If
                 End If
                 If rcv <= 0 Then Exit Do
@@ -1126,7 +1126,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function Download_Folder(ByVal displayFolderName As String, ByVal remoteDirName As String, ByVal localDirName As String, ByRef actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByRef currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal sizeDateTime As Boolean, ByVal includingSubDirectories As Boolean) As TransferOutcome
+    Private Function Download_Folder(ByVal displayFolderName As String, ByVal remoteDirName As String, ByVal localDirName As String, ByRef actNum As Integer, ByVal numOfItems As Integer, ByVal numOfBytes As Long, ByRef currentNumOfBytes As Long, ByVal transferMode As AwTransferMode, ByVal workerDownload As Boolean, ByVal includingSubDirectories As Boolean) As TransferOutcome
         Dim itms() As FileEntry
         Dim Response As TransferOutcome = TransferOutcome.Success
 
@@ -1138,42 +1138,42 @@ Public NotInheritable Class FtpClient
             End Try
         End If
 
-        itms = Me.CMD_ItemExists(remoteDirName, False, False, False, True)
+        itms = Me.CMD_ListDirectory(remoteDirName, False, False, False, True)
         Dim cursorstate As Cursor
-        Dim strDisplayDirName As String
-        Dim fi As TransferOutcome
+        Dim strLocalFile As String
+        Dim fileResponse As TransferOutcome
         Dim strFilePath As String
         Dim itmResponse As TransferOutcome
         For Each it As FileEntry In itms
-            fi = TransferOutcome.Success
+            fileResponse = TransferOutcome.Success
             cursorstate = Cursor.Current
             Application.DoEvents()
             Cursor.Current = cursorstate
             If Me.StopTransfer Then Return TransferOutcome.Aborted
             strFilePath = remoteDirName & StringResources.aaf(322692668) & it.FileName
-            strDisplayDirName = localDirName & StringResources.aaf(322692775) & it.FileName
-            If Not IsInsideFolder(localDirName, strDisplayDirName) Then
+            strLocalFile = localDirName & StringResources.aaf(322692775) & it.FileName
+            If Not IsInsideFolder(localDirName, strLocalFile) Then
                 Response = TransferOutcome.Failed
                 actNum += 1
                 currentNumOfBytes += it.FileLength
                 Continue For
             End If
             Try
-                Using strmData As New FileStream(strDisplayDirName, FileMode.Create, FileAccess.Write)
-                    fi = Me.CMD_Download(strmData, displayFolderName, strFilePath, strDisplayDirName, it.FileName, actNum, numOfItems, it.FileLength, numOfBytes, currentNumOfBytes, transferMode, sizeDateTime)
+                Using strmData As New FileStream(strLocalFile, FileMode.Create, FileAccess.Write)
+                    fileResponse = Me.CMD_Download(strmData, displayFolderName, strFilePath, strLocalFile, it.FileName, actNum, numOfItems, it.FileLength, numOfBytes, currentNumOfBytes, transferMode, workerDownload)
                     strmData.Close()
                 End Using
             Catch
                 Response = TransferOutcome.Failed
             End Try
-            If fi = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
-            If fi = TransferOutcome.Failed Then Response = TransferOutcome.Failed
+            If fileResponse = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
+            If fileResponse = TransferOutcome.Failed Then Response = TransferOutcome.Failed
             actNum += 1
             currentNumOfBytes += it.FileLength
         Next it
 
         If includingSubDirectories Then
-            itms = Me.CMD_ItemExists(remoteDirName, False, False, True, False)
+            itms = Me.CMD_ListDirectory(remoteDirName, False, False, True, False)
             For Each it As FileEntry In itms
                 cursorstate = Cursor.Current
                 Application.DoEvents()
@@ -1185,7 +1185,7 @@ Public NotInheritable Class FtpClient
                     Response = TransferOutcome.Failed
                     Continue For
                 End If
-                itmResponse = Download_Folder(displayFolderName, fldPath, fldDisplayPath, actNum, numOfItems, numOfBytes, currentNumOfBytes, transferMode, sizeDateTime, True)
+                itmResponse = Download_Folder(displayFolderName, fldPath, fldDisplayPath, actNum, numOfItems, numOfBytes, currentNumOfBytes, transferMode, workerDownload, True)
                 If itmResponse = TransferOutcome.Aborted Then Return TransferOutcome.Aborted
                 If itmResponse = TransferOutcome.Failed Then Response = TransferOutcome.Failed
             Next it
@@ -1195,11 +1195,11 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function CMD_EntryValue(ByVal dir As String, ByVal numeric As Boolean) As String
+    Private Function CMD_FilePermissions(ByVal dir As String, ByVal numeric As Boolean) As String
         Dim itms() As FileEntry
         Dim strData As String = String.Empty
 
-        itms = Me.CMD_ItemExists(dir, True, False, False, True)
+        itms = Me.CMD_ListDirectory(dir, True, False, False, True)
         If itms.Length = 1 Then
             If numeric Then
                 strData = itms(0).PermissionNumber
@@ -1223,7 +1223,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function CMD_ItemExists(ByVal itmInQuestion As String, ByVal includeCurrent As Boolean, ByVal includeParent As Boolean, ByVal includeFolders As Boolean, ByVal includeFiles As Boolean) As FileEntry()
+    Private Function CMD_ListDirectory(ByVal itmInQuestion As String, ByVal includeCurrent As Boolean, ByVal includeParent As Boolean, ByVal includeFolders As Boolean, ByVal includeFiles As Boolean) As FileEntry()
         Dim i As Integer
         Dim blnAwD As Boolean
         Dim Itms_Check() As String
@@ -1272,7 +1272,7 @@ Public NotInheritable Class FtpClient
         Dim regDirName As Regex, matDirName As Match
         Dim strPre As String
         Dim stcList() As String
-        Dim blnInternal As Boolean
+        Dim blnInclude As Boolean
         Dim perm As PermissionParser
         For Each strItmCheck As String In Itms_Check
 
@@ -1297,14 +1297,14 @@ Public NotInheritable Class FtpClient
                     If stcList(0).ToLower.StartsWith(StringResources.aaf(322691346)) Then
                         Select Case strItmName
                             Case StringResources.aaf(322692257)
-                                blnInternal = includeCurrent
+                                blnInclude = includeCurrent
                             Case StringResources.aaf(322691354)
-                                blnInternal = includeParent
+                                blnInclude = includeParent
                             Case Else
-                                blnInternal = includeFolders
+                                blnInclude = includeFolders
                         End Select
 
-                        If blnInternal Then
+                        If blnInclude Then
                             i += 1
                             perm = New PermissionParser(stcList(0).Substring(1))
                             itms(i - 1) = New FileEntry()
@@ -1316,7 +1316,7 @@ Public NotInheritable Class FtpClient
                                 Catch
                                 End Try
                                 .FileExtension = String.Empty
-                                .FileDateTime = Me.refDate(stcList(5), stcList(6), stcList(7))
+                                .FileDateTime = Me.GetUnixDate(stcList(5), stcList(6), stcList(7))
                                 .PermissionNumber = perm.GetNumericForm()
                                 .Permission = perm.GetTextForm()
                                 .Owner = stcList(2)
@@ -1335,7 +1335,7 @@ Public NotInheritable Class FtpClient
                             Catch
                             End Try
                             .FileExtension = Path.GetExtension(strItmName).TrimStart("."c)
-                            .FileDateTime = Me.refDate(stcList(5), stcList(6), stcList(7))
+                            .FileDateTime = Me.GetUnixDate(stcList(5), stcList(6), stcList(7))
                             .PermissionNumber = perm.GetNumericForm()
                             .Permission = perm.GetTextForm()
                             .Owner = stcList(2)
@@ -1346,14 +1346,14 @@ Public NotInheritable Class FtpClient
                 If stcList(2).ToLower = StringResources.aaf(322691371) Then
                     Select Case strItmName
                         Case StringResources.aaf(322692257)
-                            blnInternal = includeCurrent
+                            blnInclude = includeCurrent
                         Case StringResources.aaf(322691354)
-                            blnInternal = includeParent
+                            blnInclude = includeParent
                         Case Else
-                            blnInternal = includeFolders
+                            blnInclude = includeFolders
                     End Select
 
-                    If blnInternal Then
+                    If blnInclude Then
                         i += 1
                         itms(i - 1) = New FileEntry()
                         With itms(i - 1)
@@ -1403,7 +1403,7 @@ Public NotInheritable Class FtpClient
         itmF.FileCount = 0
         itmF.TotalBytes = 0
 
-        itms = CMD_ItemExists(itmFolder, False, False, True, True)
+        itms = CMD_ListDirectory(itmFolder, False, False, True, True)
         Dim itmFSub As DirectorySize
         For Each itm As FileEntry In itms
             Dim cursorstate As Cursor = Cursor.Current
@@ -1427,7 +1427,7 @@ Public NotInheritable Class FtpClient
     End Function
 
     Private Function CMD_ItemType(ByVal itmInQuestion As String) As PathKind
-        Dim itms() As FileEntry = CMD_ItemExists(itmInQuestion, True, False, True, True)
+        Dim itms() As FileEntry = CMD_ListDirectory(itmInQuestion, True, False, True, True)
         If itms.Length = 1 Then
             If itms(0).IsDirectory Then Return PathKind.Directory
             Return PathKind.File
@@ -1472,7 +1472,7 @@ Public NotInheritable Class FtpClient
         If Me.m_securityMode <> AwSecurityMode.None Then
             Me.CMD_Send(StringResources.aaf(322693080), True)
             Me.CMD_Reply()
-            If sslPassive Then
+            If sslDataChannel Then
                 Me.CMD_Send(StringResources.aaf(322693101), True)
                 Me.CMD_Reply()
             Else
@@ -1553,7 +1553,7 @@ Public NotInheritable Class FtpClient
                 Application.DoEvents()
                 Cursor.Current = cursorstate
                 If lstDT.Pending() Then Exit Do
-                If MsgTimeOut * 10000L < DateTime.Now.Ticks - lngTime Then Exit Do
+                If MsgTimeOut * TimeSpan.TicksPerMillisecond < DateTime.Now.Ticks - lngTime Then Exit Do
             Loop
 
             If lstDT.Pending() Then
@@ -1634,7 +1634,7 @@ Public NotInheritable Class FtpClient
     Private Function dataStream(ByVal TCP As TcpClient) As Stream
         'Ausgabestream für den Datenkanal erzeugen
         Try
-            If Me.m_securityMode <> AwSecurityMode.None AndAlso Me.sslPassive Then
+            If Me.m_securityMode <> AwSecurityMode.None AndAlso Me.sslDataChannel Then
                 Dim authenticatedStream As SslStream =
                    New SslStream(TCP.GetStream(), False,
                     New RemoteCertificateValidationCallback(AddressOf ValidateServerCertificate), Nothing)
@@ -1673,8 +1673,8 @@ Public NotInheritable Class FtpClient
 
         If Me.strmPI Is Nothing Then Return False
 
-        If AwaitingLogin Then
-            AwaitingLogin = False
+        If KeepAliveDue Then
+            KeepAliveDue = False
             If Not CMD_Autlogin() Then Return False
         End If
 
@@ -1728,7 +1728,7 @@ Public NotInheritable Class FtpClient
         Dim bData(Me.BufferLength_PI - 1) As Byte
         Dim cursorstate As Cursor
         Dim RCount As Integer
-        Dim s3 As String
+        Dim strCode As String
 
         Try
             Do
@@ -1746,13 +1746,13 @@ Public NotInheritable Class FtpClient
                 strdata &= Me.FtpEncoding.GetString(bData, 0, RCount)
 
                 If strdata.EndsWith(StringResources.aaf(322691459)) Then
-                    s3 = strdata.Substring(0, 3)
-                    If strdata.StartsWith(s3 & StringResources.aaf(322693014)) Then
+                    strCode = strdata.Substring(0, 3)
+                    If strdata.StartsWith(strCode & StringResources.aaf(322693014)) Then
                         'Single-line reply is complete.
                         Exit Do
-                    ElseIf strdata.StartsWith(s3 & StringResources.aaf(322691363)) Then
+                    ElseIf strdata.StartsWith(strCode & StringResources.aaf(322691363)) Then
                         'Multi-line reply: keep reading until its last line has arrived.
-                        If 0 < strdata.IndexOf(StringResources.aaf(322691459) & s3 & StringResources.aaf(322693014)) Then Exit Do
+                        If 0 < strdata.IndexOf(StringResources.aaf(322691459) & strCode & StringResources.aaf(322693014)) Then Exit Do
                     Else
                         'This response has nothing to do with the command sent
                         strdata = String.Empty
@@ -1781,32 +1781,32 @@ Public NotInheritable Class FtpClient
 
     Private Sub KeepAliveWork()
         'Keep Alive Timer
-        Do While WorkerTranfer
+        Do While KeepAliveRunning
             If Me.m_keepAliveEnabled Then
                 If Me.m_Status = GuardResult.Normal Then
                     Dim tick As Long = Now.Ticks
                     Dim tock As Long
                     Dim timeout As Long
-                    Do While WorkerTranfer
+                    Do While KeepAliveRunning
                         Thread.Sleep(100)
                         tock = Now.Ticks
                         timeout = m_keepAliveInterval * TimeSpan.TicksPerMillisecond
                         If timeout < (tock - tick) Then Exit Do
                     Loop
                     If Me.m_Status = GuardResult.Normal Then
-                        AwaitingLogin = True
+                        KeepAliveDue = True
                     Else
-                        AwaitingLogin = False
+                        KeepAliveDue = False
                     End If
                 Else
-                    AwaitingLogin = False
+                    KeepAliveDue = False
                 End If
             Else
-                AwaitingLogin = False
+                KeepAliveDue = False
             End If
             Thread.Sleep(100)
         Loop
-        AwaitingLogin = False
+        KeepAliveDue = False
     End Sub
 
     Private Function CMD_Autlogin() As Boolean
@@ -1850,7 +1850,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function refDate(ByVal stcMonth As String, ByVal stcDay As String, ByVal stcYear As String) As DateTime
+    Private Function GetUnixDate(ByVal stcMonth As String, ByVal stcDay As String, ByVal stcYear As String) As DateTime
         Dim intDay As Integer, intHour As Integer, intMinute As Integer, intMonth As Integer
         Dim dtReturn As DateTime = DateTime.MinValue
 
@@ -1911,7 +1911,7 @@ Public NotInheritable Class FtpClient
 
     End Function
 
-    Private Function FTPFolder_Status(ByVal itm As DirectoryInfo, ByVal IncludingSubDirectories As Boolean) As DirectorySize
+    Private Function LocalFolder_Status(ByVal itm As DirectoryInfo, ByVal IncludingSubDirectories As Boolean) As DirectorySize
         Dim itmReturn As DirectorySize
 
         'Set default struct
@@ -1928,7 +1928,7 @@ Public NotInheritable Class FtpClient
 
             If IncludingSubDirectories Then
                 For Each di As DirectoryInfo In itm.GetDirectories
-                    fldStatus = FTPFolder_Status(di, True)
+                    fldStatus = LocalFolder_Status(di, True)
                     itmReturn.FileCount += fldStatus.FileCount
                     itmReturn.TotalBytes += fldStatus.TotalBytes
                 Next di

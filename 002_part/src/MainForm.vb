@@ -170,7 +170,7 @@ Public NotInheritable Class MainForm
         SettingsHolder.XmlStore.Save(SettingsHolder.Current)
 
         '-- Save window state.
-        Dim di As String()
+        Dim tempFiles As String()
         Dim windowStore As New WindowStateStore
         windowStore.SaveState(Me)
         windowStore.SaveLocation(Me)
@@ -189,9 +189,9 @@ Public NotInheritable Class MainForm
         Next
 
         '-- Delete temp files.
-        di = Directory.GetFiles(dummyFileDirectorPath)
+        tempFiles = Directory.GetFiles(dummyFileDirectorPath)
         Dim s As String
-        For Each s In di
+        For Each s In tempFiles
             Try
                 File.Delete(s)
             Catch
@@ -1150,7 +1150,7 @@ Public NotInheritable Class MainForm
             Me.textLog.AppendText("転送は中止されました。" & vbCrLf)
         Else
             Dim message As String
-            message = "ファイル数：" & fileCount.ToString("#,0") & "  合計サイズ：" & Me.GetFileSizeString(totalBytes) & Chr(13)
+            message = "ファイル数：" & fileCount.ToString("#,0") & "  合計サイズ：" & Me.GetFileSizeString(totalBytes) & vbCr
             MessageBox.Show(message, "Notice", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
@@ -1162,7 +1162,7 @@ Public NotInheritable Class MainForm
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub menuCommandSyetem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuCommandSyetem.Click
+    Private Sub menuCommandSystem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuCommandSystem.Click
 
         If Not ftpCom.GetIsConnected() Then Exit Sub
 
@@ -1172,7 +1172,7 @@ Public NotInheritable Class MainForm
         If sysMessage = String.Empty Then
             Me.textLog.AppendText("転送エラーが発生しました。" & vbCrLf)
         Else
-            Dim message As String = "サーバ情報：" & sysMessage & Chr(13)
+            Dim message As String = "サーバ情報：" & sysMessage & vbCr
             MessageBox.Show(message)
         End If
 
@@ -1348,14 +1348,14 @@ Public NotInheritable Class MainForm
         Dim splash As AboutDialog
         Dim s As String = String.Empty
         s = s & "Version " & AppInfo.Edition
-        s = s & Chr(13)
+        s = s & vbCr
         s = s & "Asterworld 用のコマンドレット、" & AppInfo.Version
-        s = s & Chr(13)
-        s = s & Chr(13)
+        s = s & vbCr
+        s = s & vbCr
         s = s & "DsaPixFTPはMITライセンス下に提供されます。"
-        s = s & Chr(13)
+        s = s & vbCr
         s = s & "ライセンスの詳細はReadme.htmlをご覧ください。"
-        s = s & Chr(13)
+        s = s & vbCr
         s = s & AppInfo.Copyright
         splash = New AboutDialog()
         splash.SetTitle(AppInfo.Title)
@@ -1562,18 +1562,18 @@ Public NotInheritable Class MainForm
     ''' <remarks></remarks>
     Private Sub ftpCom_Progress(ByVal sender As Object, ByVal e As FileTransferEventArgs)
 
-        Dim transferredBytes As Long
+        Dim fileSize As Long
         Dim completedCount As Integer = e.GetCompleted() + 1
         Dim message As String
         Dim totalCount As Integer = e.GetTotal()
-        transferredBytes = e.GetBytesTransferred()
+        fileSize = e.GetFileSize()
 
         'Sizes over 2 GB are scaled down to fit the bar's Integer range.
         Dim scale As Long = e.GetTotalBytes() \ Integer.MaxValue + 1
         Me.toolStripProgress1.Maximum = CInt(e.GetTotalBytes() \ scale)
 
-        If e.GetElapsed() \ scale <= Me.toolStripProgress1.Maximum Then
-            Me.toolStripProgress1.Value = CInt(e.GetElapsed() \ scale)
+        If e.GetTotalTransferred() \ scale <= Me.toolStripProgress1.Maximum Then
+            Me.toolStripProgress1.Value = CInt(e.GetTotalTransferred() \ scale)
         End If
 
         message = String.Empty
@@ -1586,12 +1586,12 @@ Public NotInheritable Class MainForm
         End Select
 
         If 1 < e.GetTotal() Then
-            Dim z As Integer = totalCount.ToString().Length
-            message = message & e.GetFileName() & " - " & completedCount.ToString().PadLeft(z, "0"c) & "/" & totalCount.ToString() & " - "
+            Dim digits As Integer = totalCount.ToString().Length
+            message = message & e.GetTransferName() & " - " & completedCount.ToString().PadLeft(digits, "0"c) & "/" & totalCount.ToString() & " - "
         End If
 
-        message = message & e.GetMessage() & " - "
-        message = message & Me.GetFileSizeString(transferredBytes)
+        message = message & e.GetFileName() & " - "
+        message = message & Me.GetFileSizeString(fileSize)
 
         Me.toolStripLblStatus.Text = message
         Me.StatusStrip1.Update()
@@ -1925,7 +1925,7 @@ Public NotInheritable Class MainForm
             Me.menuCommandRename.Enabled = (hasSelectedL Or hasSelectedH) And isReady
             Me.menuCommandPermission.Enabled = isServerFocused And hasSelectedH And isReady
             Me.menuCommandSize.Enabled = (hasSelectedL Or hasSelectedH) And isReady
-            Me.menuCommandSyetem.Enabled = isReady
+            Me.menuCommandSystem.Enabled = isReady
 
             Me.menuToolPermissionNumber.Enabled = isReady
             Me.menuToolColumn.Enabled = isReady
@@ -1956,7 +1956,7 @@ Public NotInheritable Class MainForm
             Me.menuCommandRename.Enabled = isLocalFocused And hasSelectedL
             Me.menuCommandPermission.Enabled = False
             Me.menuCommandSize.Enabled = isLocalFocused And hasSelectedL
-            Me.menuCommandSyetem.Enabled = False
+            Me.menuCommandSystem.Enabled = False
 
             Me.menuToolPermissionNumber.Enabled = True
             Me.menuToolColumn.Enabled = True
@@ -2031,8 +2031,8 @@ Public NotInheritable Class MainForm
     ''' <remarks></remarks>
     Private Sub ConfirmLastLineExistence()
 
-        If ftpCom.GetIsConnected() AndAlso Not Me.textLog.Text.EndsWith(Chr(13)) Then
-            Me.textLog.AppendText(Chr(13))
+        If ftpCom.GetIsConnected() AndAlso Not Me.textLog.Text.EndsWith(vbCr) Then
+            Me.textLog.AppendText(vbCr)
         End If
 
     End Sub
