@@ -1,5 +1,5 @@
 ''' <summary>
-'''   Job 11: a host with dial-up set dials its entry before connecting, on the dial-up stand-in's default phonebook
+'''   A host with dial-up set dials its entry before connecting, on the dial-up stand-in's default phonebook
 '''   (APPDATA points it at the test's folder); exit hangs up after its confirmation.
 ''' </summary>
 Public Class DialupTests

@@ -1,5 +1,5 @@
 ''' <summary>
-'''   Job 10: exit writes the settings, the window state and the ini file and empties the temp folder; the close box
+'''   Exit writes the settings, the window state and the ini file and empties the temp folder; the close box
 '''   asks first while a line is up, and No keeps everything as it was.
 ''' </summary>
 Public Class ExitTests

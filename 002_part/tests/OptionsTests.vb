@@ -1,5 +1,5 @@
 ''' <summary>
-'''   Job 9: "show permissions as numbers" and the transfer mode are kept in Settings.xml across a restart.
+'''   "Show permissions as numbers" and the transfer mode are kept in Settings.xml across a restart.
 ''' </summary>
 Public Class OptionsTests
 

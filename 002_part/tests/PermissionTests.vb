@@ -1,5 +1,5 @@
 ''' <summary>
-'''   Job 13: FilePermissionsDialog and PermissionParser keep the boxes, the text form and the three-digit number in step.
+'''   FilePermissionsDialog and PermissionParser keep the boxes, the text form and the three-digit number in step.
 ''' </summary>
 Public Class PermissionTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-'''   Job 12: what the FTP client reports during a transfer shows in the main window.
+'''   What the FTP client reports during a transfer shows in the main window.
 ''' </summary>
 Public Class RemoteTests
 

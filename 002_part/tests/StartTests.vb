@@ -1,5 +1,5 @@
 ''' <summary>
-'''   Job 1: the main window starts on the selected host's local start folder and keeps its size across a restart.
+'''   The main window starts on the selected host's local start folder and keeps its size across a restart.
 ''' </summary>
 Public Class StartTests
 
